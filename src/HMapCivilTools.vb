@@ -186,10 +186,11 @@ Public Class HMapCivilTools
                                     Dim pMethodInfo As Reflection.MethodInfo() = acBObj.GetType().GetMethods()
                                     For Each mi As Reflection.MethodInfo In pMethodInfo
                                         ' Both sides are upper-cased, so this is a
-                                        ' case-insensitive prefix test. The object is added once
-                                        ' for each matching method, not once per object.
+                                        ' case-insensitive prefix test. The object is added once,
+                                        ' at its first matching method.
                                         If mi.Name.ToUpper() Like "GetDisplayStyle*".ToUpper Then
                                             acDBObjCollection.Add(acBObj)
+                                            Exit For
                                         End If
                                     Next
                                 End If

@@ -1,0 +1,140 @@
+' Plain stand-in for the AutoCAD host (Autodesk.AutoCAD.ApplicationServices): not Autodesk's code. Documents
+' are drawings read by StandIn.DrawingFile; the active one is what commands work on.
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+
+Namespace Autodesk.AutoCAD.ApplicationServices
+
+    Public Class Document
+        Implements IDisposable
+        Private ReadOnly pDatabase As Database
+        Private ReadOnly pEditor As Editor
+        Private pDisposed As Boolean
+        Public Property Name As String
+        Public Property IsReadOnly As Boolean
+        Public Sub New(db As Database, name As String)
+            pDatabase = db
+            Me.Name = name
+            pEditor = New Editor(Me)
+        End Sub
+        Public ReadOnly Property Database As Database
+            Get
+                Return pDatabase
+            End Get
+        End Property
+        Public ReadOnly Property Editor As Editor
+            Get
+                Return pEditor
+            End Get
+        End Property
+        Public ReadOnly Property TransactionManager As TransactionManager
+            Get
+                Return pDatabase.TransactionManager
+            End Get
+        End Property
+        Public ReadOnly Property IsDisposed As Boolean
+            Get
+                Return pDisposed
+            End Get
+        End Property
+        Public Function LockDocument() As DocumentLock
+            Return New DocumentLock()
+        End Function
+        Public Sub Dispose() Implements IDisposable.Dispose
+            pDisposed = True
+        End Sub
+    End Class
+
+    Public Class DocumentLock
+        Implements IDisposable
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class DocumentCollection
+        Implements IEnumerable
+        Friend ReadOnly Items As New List(Of Document)
+        Private pActive As Document
+        Public Property MdiActiveDocument As Document
+            Get
+                Return pActive
+            End Get
+            Set(value As Document)
+                If value IsNot Nothing AndAlso Not Items.Contains(value) Then Items.Add(value)
+                pActive = value
+            End Set
+        End Property
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Items.Count
+            End Get
+        End Property
+        ''' <summary>Opens a drawing file of the stand-in's format (see StandIn.DrawingFile).</summary>
+        Public Function Open(fileName As String, forReadOnly As Boolean) As Document
+            Dim doc As Document = StandIn.DrawingFile.Read(fileName)
+            doc.IsReadOnly = forReadOnly
+            Items.Add(doc)
+            Return doc
+        End Function
+        Friend Sub Close(doc As Document)
+            Items.Remove(doc)
+            If pActive Is doc Then pActive = Items.LastOrDefault()
+            doc.Dispose()
+        End Sub
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Items.ToList().GetEnumerator()
+        End Function
+    End Class
+
+    Namespace Core
+        Public NotInheritable Class Application
+            Private Shared ReadOnly pDocuments As New DocumentCollection()
+            Private Shared ReadOnly pMainWindow As New Autodesk.AutoCAD.Windows.Window()
+            Public Shared Event BeginQuit As EventHandler
+            Public Shared ReadOnly Property DocumentManager As DocumentCollection
+                Get
+                    Return pDocuments
+                End Get
+            End Property
+            Public Shared ReadOnly Property MainWindow As Autodesk.AutoCAD.Windows.Window
+                Get
+                    Return pMainWindow
+                End Get
+            End Property
+            ''' <summary>Raised by the host when it starts quitting.</summary>
+            Friend Shared Sub RaiseBeginQuit()
+                RaiseEvent BeginQuit(Nothing, EventArgs.Empty)
+            End Sub
+        End Class
+    End Namespace
+
+    Public NotInheritable Class Application
+        Public Shared ReadOnly Property DocumentManager As DocumentCollection
+            Get
+                Return Core.Application.DocumentManager
+            End Get
+        End Property
+        Public Shared ReadOnly Property MainWindow As Autodesk.AutoCAD.Windows.Window
+            Get
+                Return Core.Application.MainWindow
+            End Get
+        End Property
+        ''' <summary>Shows the window and returns at once; the host's message loop keeps it usable.</summary>
+        Public Shared Sub ShowModelessDialog(formToShow As System.Windows.Forms.Form)
+            StandIn.HostIO.OpenWindows.Add(formToShow)
+            AddHandler formToShow.FormClosed, Sub() StandIn.HostIO.OpenWindows.Remove(formToShow)
+            formToShow.Show()
+        End Sub
+        Public Shared Function ShowModalDialog(formToShow As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
+            Return formToShow.ShowDialog()
+        End Function
+    End Class
+
+End Namespace
+
+Namespace Autodesk.AutoCAD.Windows
+    ''' <summary>The host's main window: a fixed screen rectangle.</summary>
+    Public Class Window
+        Public ReadOnly Property Bounds As New System.Drawing.Rectangle(0, 0, 1280, 800)
+    End Class
+End Namespace

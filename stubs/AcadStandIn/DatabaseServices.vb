@@ -1,0 +1,449 @@
+' Plain stand-in for the AutoCAD host (Autodesk.AutoCAD.DatabaseServices): not Autodesk's code. One in-memory
+' database per drawing; every object gets a handle from the database's handle seed.
+Imports Autodesk.AutoCAD.Runtime
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+
+    Public Enum OpenMode
+        ForRead = 0
+        ForWrite = 1
+        ForNotify = 2
+    End Enum
+
+    Public Structure Handle
+        Private ReadOnly pValue As Long
+        Public Sub New(value As Long)
+            pValue = value
+        End Sub
+        Public ReadOnly Property Value As Long
+            Get
+                Return pValue
+            End Get
+        End Property
+        Public ReadOnly Property IsOne As Boolean
+            Get
+                Return pValue = 1
+            End Get
+        End Property
+        Public Overrides Function ToString() As String
+            Return Hex(pValue)
+        End Function
+    End Structure
+
+    Public Structure ObjectId
+        Friend ReadOnly Obj As DBObject
+        Friend Sub New(o As DBObject)
+            Obj = o
+        End Sub
+        Public Shared ReadOnly Property Null As ObjectId
+            Get
+                Return New ObjectId(Nothing)
+            End Get
+        End Property
+        Public ReadOnly Property IsNull As Boolean
+            Get
+                Return Obj Is Nothing
+            End Get
+        End Property
+        Public ReadOnly Property IsValid As Boolean
+            Get
+                Return Obj IsNot Nothing
+            End Get
+        End Property
+        Public ReadOnly Property IsErased As Boolean
+            Get
+                Return Obj IsNot Nothing AndAlso Obj.IsErased
+            End Get
+        End Property
+        Public ReadOnly Property Handle As Handle
+            Get
+                Return If(Obj Is Nothing, New Handle(0), Obj.Handle)
+            End Get
+        End Property
+        Public ReadOnly Property Database As Database
+            Get
+                Return If(Obj Is Nothing, Nothing, Obj.Database)
+            End Get
+        End Property
+        Public ReadOnly Property ObjectClass As RXClass
+            Get
+                Return Obj.ObjectClass
+            End Get
+        End Property
+        Public Shared Operator =(a As ObjectId, b As ObjectId) As Boolean
+            Return a.Obj Is b.Obj
+        End Operator
+        Public Shared Operator <>(a As ObjectId, b As ObjectId) As Boolean
+            Return a.Obj IsNot b.Obj
+        End Operator
+        Public Overrides Function Equals(o As Object) As Boolean
+            Return TypeOf o Is ObjectId AndAlso CType(o, ObjectId).Obj Is Obj
+        End Function
+        Public Overrides Function GetHashCode() As Integer
+            Return If(Obj Is Nothing, 0, Obj.GetHashCode())
+        End Function
+        Public Overrides Function ToString() As String
+            Return "(" & Handle.ToString() & ")"
+        End Function
+    End Structure
+
+    ''' <summary>A drawing object. It belongs to a database once AddToDatabase gave it a handle.</summary>
+    Public Class DBObject
+        Implements IDisposable
+        Friend pDatabase As Database
+        Friend pHandle As Long
+        Friend pErased As Boolean
+        Friend pTransaction As Transaction
+        Friend pComView As Object
+
+        Public ReadOnly Property Database As Database
+            Get
+                Return pDatabase
+            End Get
+        End Property
+        Public ReadOnly Property Handle As Handle
+            Get
+                Return New Handle(pHandle)
+            End Get
+        End Property
+        Public ReadOnly Property ObjectId As ObjectId
+            Get
+                Return If(pDatabase Is Nothing, ObjectId.Null, New ObjectId(Me))
+            End Get
+        End Property
+        Public ReadOnly Property IsErased As Boolean
+            Get
+                Return pErased
+            End Get
+        End Property
+        Public ReadOnly Property IsNewObject As Boolean
+            Get
+                Return pDatabase Is Nothing
+            End Get
+        End Property
+        Public ReadOnly Property IsTransactionResident As Boolean
+            Get
+                Return pDatabase IsNot Nothing
+            End Get
+        End Property
+        Public ReadOnly Property IsDisposed As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+        ''' <summary>The COM view of the same drawing object, made once it is in a database.</summary>
+        Public ReadOnly Property AcadObject As Object
+            Get
+                If pDatabase Is Nothing Then Throw New Runtime.Exception("eNotInDatabase")
+                If pComView Is Nothing Then pComView = MakeComView()
+                Return pComView
+            End Get
+        End Property
+        Friend Overridable Function MakeComView() As Object
+            Throw New NotImplementedException("DBObject.AcadObject for " & Me.GetType().Name)
+        End Function
+        Friend Overridable ReadOnly Property ObjectClass As RXClass
+            Get
+                Return New RXClass("AcDb" & Me.GetType().Name, Me.GetType().Name.ToUpper())
+            End Get
+        End Property
+        Public Sub [Erase]()
+            [Erase](True)
+        End Sub
+        Public Overridable Sub [Erase](erasing As Boolean)
+            If pDatabase Is Nothing Then Throw New Runtime.Exception("eNotInDatabase")
+            pErased = erasing
+        End Sub
+        Public Sub UpgradeOpen()
+        End Sub
+        Public Sub DowngradeOpen()
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class DBObjectCollection
+        Implements IEnumerable
+        Private ReadOnly pItems As New List(Of DBObject)
+        Public Function Add(value As DBObject) As Integer
+            pItems.Add(value)
+            Return pItems.Count - 1
+        End Function
+        Public ReadOnly Property Count As Integer
+            Get
+                Return pItems.Count
+            End Get
+        End Property
+        Default Public Property Item(index As Integer) As DBObject
+            Get
+                Return pItems(index)
+            End Get
+            Set(value As DBObject)
+                pItems(index) = value
+            End Set
+        End Property
+        Public Sub Remove(value As DBObject)
+            pItems.Remove(value)
+        End Sub
+        Public Sub RemoveAt(index As Integer)
+            pItems.RemoveAt(index)
+        End Sub
+        Public Function Contains(value As DBObject) As Boolean
+            Return pItems.Contains(value)
+        End Function
+        Public Sub Clear()
+            pItems.Clear()
+        End Sub
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return pItems.GetEnumerator()
+        End Function
+        Public Sub Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>A drawing: objects by handle; handles are issued from the handle seed.</summary>
+    Public Class Database
+        Implements IDisposable
+        Friend ReadOnly Objects As New Dictionary(Of Long, DBObject)
+        Private pHandseed As Long = 1
+        Private ReadOnly pTransactionManager As TransactionManager
+        Friend ReadOnly BlockTable As BlockTable
+        Friend ReadOnly ModelSpace As BlockTableRecord
+        Friend ReadOnly Layers As LayerTable
+        Public Property Filename As String = ""
+
+        Public Sub New()
+            pTransactionManager = New TransactionManager(Me)
+            BlockTable = New BlockTable()
+            AddObject(BlockTable)
+            ModelSpace = New BlockTableRecord() With {.Name = BlockTableRecord.ModelSpace}
+            AddObject(ModelSpace)
+            Layers = New LayerTable()
+            AddObject(Layers)
+            Layers.Add(New LayerTableRecord() With {.Name = "0", .ColorIndex = 7})
+        End Sub
+
+        ''' <summary>Gives the object the next handle and makes it part of this drawing.</summary>
+        Friend Function AddObject(obj As DBObject) As ObjectId
+            If obj.pDatabase Is Nothing Then
+                obj.pDatabase = Me
+                obj.pHandle = pHandseed
+                Objects(pHandseed) = obj
+                pHandseed += 1
+            End If
+            Return obj.ObjectId
+        End Function
+
+        Public ReadOnly Property TransactionManager As TransactionManager
+            Get
+                Return pTransactionManager
+            End Get
+        End Property
+        Public ReadOnly Property BlockTableId As ObjectId
+            Get
+                Return BlockTable.ObjectId
+            End Get
+        End Property
+        Public ReadOnly Property LayerTableId As ObjectId
+            Get
+                Return Layers.ObjectId
+            End Get
+        End Property
+        Public ReadOnly Property CurrentSpaceId As ObjectId
+            Get
+                Return ModelSpace.ObjectId
+            End Get
+        End Property
+        Public ReadOnly Property Handseed As Handle
+            Get
+                Return New Handle(pHandseed)
+            End Get
+        End Property
+        Public Function TryGetObjectId(objHandle As Handle, ByRef id As ObjectId) As Boolean
+            Dim obj As DBObject = Nothing
+            If Objects.TryGetValue(objHandle.Value, obj) Then
+                id = obj.ObjectId
+                Return True
+            End If
+            Return False
+        End Function
+        Public Function GetObjectId(createIfNotFound As Boolean, objHandle As Handle, identifier As Integer) As ObjectId
+            Dim id As ObjectId = ObjectId.Null
+            If Not TryGetObjectId(objHandle, id) Then Throw New Runtime.Exception("eUnknownHandle")
+            Return id
+        End Function
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class TransactionManager
+        Private ReadOnly pDatabase As Database
+        Private ReadOnly pOpen As New List(Of Transaction)
+        Friend Sub New(db As Database)
+            pDatabase = db
+        End Sub
+        Public Function StartTransaction() As Transaction
+            Return Track(New Transaction(Me))
+        End Function
+        Public Function StartOpenCloseTransaction() As OpenCloseTransaction
+            Return CType(Track(New OpenCloseTransaction(Me)), OpenCloseTransaction)
+        End Function
+        Private Function Track(t As Transaction) As Transaction
+            pOpen.Add(t)
+            Return t
+        End Function
+        Friend Sub Ended(t As Transaction)
+            pOpen.Remove(t)
+        End Sub
+        Public ReadOnly Property TopTransaction As Transaction
+            Get
+                Return If(pOpen.Count = 0, Nothing, pOpen(pOpen.Count - 1))
+            End Get
+        End Property
+        Public ReadOnly Property NumberOfActiveTransactions As Integer
+            Get
+                Return pOpen.Count
+            End Get
+        End Property
+        Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
+            Return Transaction.Open(id)
+        End Function
+    End Class
+
+    ''' <summary>Opens objects; disposing it without Commit takes back the objects it added.</summary>
+    Public Class Transaction
+        Implements IDisposable
+        Private ReadOnly pManager As TransactionManager
+        Private ReadOnly pAdded As New List(Of DBObject)
+        Private pEnded As Boolean
+        Friend Sub New(manager As TransactionManager)
+            pManager = manager
+        End Sub
+        Friend Shared Function Open(id As ObjectId) As DBObject
+            If id.Obj Is Nothing Then Throw New Runtime.Exception("eNullObjectId")
+            If id.Obj.IsErased Then Throw New Runtime.Exception("eWasErased")
+            Return id.Obj
+        End Function
+        Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
+            Return Open(id)
+        End Function
+        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
+            If openErased AndAlso id.Obj IsNot Nothing Then Return id.Obj
+            Return Open(id)
+        End Function
+        Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
+            If add Then pAdded.Add(obj) Else pAdded.Remove(obj)
+        End Sub
+        Public Sub Commit()
+            pAdded.Clear()
+            [End]()
+        End Sub
+        Public Sub Abort()
+            For Each o As DBObject In pAdded
+                If o.pDatabase IsNot Nothing Then o.pErased = True
+            Next
+            pAdded.Clear()
+            [End]()
+        End Sub
+        Private Sub [End]()
+            If Not pEnded Then
+                pEnded = True
+                pManager.Ended(Me)
+            End If
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Not pEnded Then Abort()
+        End Sub
+    End Class
+
+    Public Class OpenCloseTransaction
+        Inherits Transaction
+        Friend Sub New(manager As TransactionManager)
+            MyBase.New(manager)
+        End Sub
+    End Class
+
+    ''' <summary>A table of named records.</summary>
+    Public MustInherit Class SymbolTable
+        Inherits DBObject
+        Implements IEnumerable
+        Friend ReadOnly Records As New List(Of SymbolTableRecord)
+        Public Function Has(name As String) As Boolean
+            Return Find(name) IsNot Nothing
+        End Function
+        Default Public ReadOnly Property Item(name As String) As ObjectId
+            Get
+                Dim r = Find(name)
+                If r Is Nothing Then Throw New Runtime.Exception("eKeyNotFound")
+                Return r.ObjectId
+            End Get
+        End Property
+        Friend Function Find(name As String) As SymbolTableRecord
+            Return Records.FirstOrDefault(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase) AndAlso Not r.IsErased)
+        End Function
+        Public Function Add(record As SymbolTableRecord) As ObjectId
+            Records.Add(record)
+            Return pDatabase.AddObject(record)
+        End Function
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Records.Where(Function(r) Not r.IsErased).Select(Function(r) r.ObjectId).GetEnumerator()
+        End Function
+    End Class
+
+    Public MustInherit Class SymbolTableRecord
+        Inherits DBObject
+        Public Property Name As String = ""
+    End Class
+
+    Public Class BlockTable
+        Inherits SymbolTable
+    End Class
+
+    Public Class LayerTable
+        Inherits SymbolTable
+    End Class
+
+    Public Class LayerTableRecord
+        Inherits SymbolTableRecord
+        Public Property ColorIndex As Short = 7
+        Public Property IsOff As Boolean
+        Public Property IsFrozen As Boolean
+        Public Property IsLocked As Boolean
+    End Class
+
+    Public Class BlockTableRecord
+        Inherits SymbolTableRecord
+        Public Const ModelSpace As String = "*Model_Space"
+        Friend ReadOnly Entities As New List(Of Entity)
+        Public Function AppendEntity(entity As Entity) As ObjectId
+            Entities.Add(entity)
+            entity.pOwner = Me
+            Return pDatabase.AddObject(entity)
+        End Function
+    End Class
+
+    ''' <summary>A drawing object with a layer, in a block such as model space.</summary>
+    Public Class Entity
+        Inherits DBObject
+        Friend pOwner As BlockTableRecord
+        Public Property Layer As String = "0"
+        Public Property Visible As Boolean = True
+        Public Property ColorIndex As Integer = 256
+        Public Property LayerId As ObjectId
+            Get
+                If pDatabase Is Nothing Then Return ObjectId.Null
+                Dim r = pDatabase.Layers.Find(Layer)
+                Return If(r Is Nothing, ObjectId.Null, r.ObjectId)
+            End Get
+            Set(value As ObjectId)
+                Layer = CType(value.Obj, LayerTableRecord).Name
+            End Set
+        End Property
+        Public ReadOnly Property OwnerId As ObjectId
+            Get
+                Return If(pOwner Is Nothing, ObjectId.Null, pOwner.ObjectId)
+            End Get
+        End Property
+    End Class
+
+End Namespace
