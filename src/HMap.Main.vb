@@ -243,7 +243,7 @@ Partial Public Class HMapDGM
                     If pTempSurf Is Nothing Then
                         ' The temp surface helper is shared across calls and bound to the
                         ' document given on its first creation.
-                        pTempSurf = New HMapTempSurf(AcadVersionSpecific.getAcadDocCOM(AcadDoc, False))
+                        pTempSurf = New HMapTempSurf(TORTERIOAcadConn.AcadVersionSpecific.getAcadDocCOM(AcadDoc, False))
                     End If
                     DestDGMCOM = pTempSurf.getDgmCopy(CType(SourceDgm_COM, IAeccTinSurface))
                 Else

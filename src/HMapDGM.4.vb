@@ -608,7 +608,7 @@ raus:
     ''' the count. Invalid, erased and non-curve ids are skipped. Returns False only when an
     ''' exception occurs.
     ''' </summary>
-    Public Shared Function setDGMBreakLines3D(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef Surf As Autodesk.AECC.Interop.Land.IAeccTinSurface, ByRef ObjIDs() As Autodesk.AutoCAD.DatabaseServices.ObjectId, ByVal SendMessage As Boolean) As Boolean
+    Public Overloads Shared Function setDGMBreakLines3D(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef Surf As Autodesk.AECC.Interop.Land.IAeccTinSurface, ByRef ObjIDs() As Autodesk.AutoCAD.DatabaseServices.ObjectId, ByVal SendMessage As Boolean) As Boolean
 
         Dim myRet As Boolean = True
 

@@ -230,11 +230,11 @@ Public Class HMapDGMGradingObj
         Try
             Dim acEntPLKontur As Polyline3d = Nothing
             Dim acBlockTableRecord As BlockTableRecord = _
-                CType(TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite), _
+                CType(TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), _
                 BlockTableRecord)
 
             Dim cDtm As IAeccSurface = _
-                TORTERIOAcadConn.TORTERIOAcTools.getObjectByObjectID(TrAct, DtmObjID, OpenMode.ForRead).AcadObject
+                TORTERIOAcadConn.TORTERIOAcTools.getObjectByObjectID(TrAct, DtmObjID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead).AcadObject
 
             Dim _3dCutCurve As Curve = HMapDGM.createCurveFromDgmHeights(cDtm, DtmCutCurve)
 
@@ -353,7 +353,7 @@ Public Class HMapDGMGradingObj
                             Else
                                 ' Without exploding, the surface's own database object is
                                 ' returned, opened for write in the active transaction.
-                                retVal.Add(TORTERIOAcadConn.TORTERIOAcTools.getObjectByHandle(TrAct, AcadDoc.Database, cDgmNew.Handle, OpenMode.ForWrite))
+                                retVal.Add(TORTERIOAcadConn.TORTERIOAcTools.getObjectByHandle(TrAct, AcadDoc.Database, cDgmNew.Handle, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite))
                             End If
                         End If
 

@@ -290,7 +290,7 @@ Partial Public Class HMapDGMV2
           Next
 
         Else
-          TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der SampleLine/Querprofillinien-Eigenschaften (Main)", "TORTERIO.HMap.HMapDGMV2.HMapSampleLine.getHMapObjCacheData", TORTERIOMessaging.MsgTypes.Information)
+          TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der SampleLine/Querprofillinien-Eigenschaften (Main)", "TORTERIO.HMap.HMapDGMV2.HMapSampleLine.getHMapObjCacheData", Nothing, TORTERIOMessaging.MsgTypes.Information)
         End If
 
       Catch ex As Exception

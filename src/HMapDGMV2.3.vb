@@ -363,7 +363,7 @@ Partial Public Class HMapDGMV2
                     Try
                         ' BandStyle is read through TypeDescriptor on the band set item and then
                         ' cast; anything not castable to IAeccBandStyle is passed over.
-                        Dim objDescriptorCollCurSurf As System.ComponentModel.PropertyDescriptorCollection = ComponentModel.TypeDescriptor.GetProperties(ProfileView.BandSet.Item(i))
+                        Dim objDescriptorCollCurSurf As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ProfileView.BandSet.Item(i))
 
                         'Process BandStyle
                         Dim propDescriptorCurBandStyle As System.ComponentModel.PropertyDescriptor = objDescriptorCollCurSurf.Item("BandStyle")

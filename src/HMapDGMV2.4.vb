@@ -265,7 +265,7 @@ Partial Public Class HMapDGMV2
 
 
   Public Shared Function selectProfileView(ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByRef TrAct As Transaction, MsgText As String) As Object
-   Return AcadVersionSpecific.selectProfileView(AcadDoc, TrAct, MsgText)
+   Return TORTERIOAcadConn.AcadVersionSpecific.selectProfileView(AcadDoc, TrAct, MsgText)
   End Function
 
  End Class

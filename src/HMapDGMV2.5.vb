@@ -117,7 +117,7 @@ Partial Public Class HMapDGMV2
                     ' values.
                     TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der SectionLine/Querprofillinien-Eigenschaften (Main)", _
                                              "TORTERIO.HMap.HMapDGMV2.HMapSectionLine.getHMapObjCacheData", _
-                                             TORTERIOMessaging.MsgTypes.Warnung)
+                                             Nothing, TORTERIOMessaging.MsgTypes.Warnung)
                 End If
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der SectionLine/Querprofillinien-Eigenschaften", _

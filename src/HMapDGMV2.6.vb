@@ -92,7 +92,7 @@ Partial Public Class HMapDGMV2
                     'ObjektError
                     TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der SectionView/Querprofilplan-Eigenschaften (Main)", _
                                          "TORTERIO.HMap.HMapDGMV2.HMapSectionView.getHMapObjCacheData", _
-                                         TORTERIOMessaging.MsgTypes.MsgError)
+                                         Nothing, TORTERIOMessaging.MsgTypes.MsgError)
                 End If
 
             Catch ex As Exception

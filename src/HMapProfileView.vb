@@ -19,7 +19,7 @@ Partial Public Class HMapDGMV2
         Public Shared Function getProfileHandle(ByRef ObjID As ObjectId) As ObjectId
 
             Dim ret As ObjectId
-            Dim AeccDoc As IAeccDocument = CType(getAeccApp(True).ActiveDocument, IAeccDocument)
+            Dim AeccDoc As IAeccDocument = CType(HMapDGM.getAeccApp(True).ActiveDocument, IAeccDocument)
 
             Dim ai As AcadEntity = CType(AeccDoc.HandleToObject(Hex(ObjID.Handle.Value)), AcadEntity)
             Dim EnDCol As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ai)
@@ -173,7 +173,7 @@ Partial Public Class HMapDGMV2
             Dim ProfileView As IAeccProfileView = Nothing
             Try
                 '-----------------------------------------------------------
-                Dim AcadDOCCom As IAcadDocument = AcadVersionSpecific.getAcadDocCOM(AcadDoc, False)
+                Dim AcadDOCCom As IAcadDocument = TORTERIOAcadConn.AcadVersionSpecific.getAcadDocCOM(AcadDoc, False)
 
                 Dim AeccDoc As IAeccDocument = HMapAeccDocHandling.getAeccDoc(AcadDOCCom.FullName, AcadDOCCom.Name)
 

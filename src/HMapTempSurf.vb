@@ -113,6 +113,34 @@ Partial Public Class HMapTempSurf
     End Function
 
 
+    ''' <summary>Bound to the document the copies are made in; closing or leaving it releases them.</summary>
+    Friend Sub New(ByVal TempDoc As Autodesk.AutoCAD.Interop.AcadDocument)
+        pTempDoc = TempDoc
+        If pTempDoc IsNot Nothing Then
+            AddHandler pTempDoc.BeginDocClose, AddressOf pTempDoc_BeginDocClose
+            AddHandler pTempDoc.Deactivate, AddressOf pTempDoc_Deactivate
+            pHandlerSet = True
+        End If
+    End Sub
+
+    ''' <summary>Detaches the document's handlers, deletes the temporary copy and forgets it.</summary>
+    Friend Sub myFinalize()
+        If pHandlerSet Then
+            RemoveHandler pTempDoc.BeginDocClose, AddressOf pTempDoc_BeginDocClose
+            RemoveHandler pTempDoc.Deactivate, AddressOf pTempDoc_Deactivate
+            pHandlerSet = False
+        End If
+        If pTempTinSurf IsNot Nothing Then
+            Try
+                pTempTinSurf.Delete()
+            Catch ex As System.Exception
+            End Try
+        End If
+        pTempTinSurf = Nothing
+        pTempSourceDgmName = Nothing
+        pTempDoc = Nothing
+    End Sub
+
     Private Sub pTempDoc_BeginDocClose(ByRef Cancel As Boolean)
         myFinalize()
     End Sub

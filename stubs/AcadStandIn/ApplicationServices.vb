@@ -40,6 +40,20 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Function LockDocument() As DocumentLock
             Return New DocumentLock()
         End Function
+        ''' <summary>The COM view of the document: the Civil document, made once.</summary>
+        Friend ComDocument As Autodesk.AECC.Interop.UiLand.AeccDocument
+        Public ReadOnly Property AcadDocument As Object
+            Get
+                If ComDocument Is Nothing Then ComDocument = New Autodesk.AECC.Interop.UiLand.AeccDocument With {.Doc = Me}
+                Return ComDocument
+            End Get
+        End Property
+        Friend ReadOnly SentCommands As New List(Of String)
+        ''' <summary>Queues a command string; the stand-in prints it ("[sent] ...", a carriage return shown as \n) and keeps it.</summary>
+        Public Sub SendStringToExecute(command As String, activate As Boolean, wrapUpInactiveDoc As Boolean, echoCommand As Boolean)
+            SentCommands.Add(command)
+            StandIn.HostIO.WriteLine("[sent] " & command.Replace(vbCr, "\n"))
+        End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             pDisposed = True
         End Sub
@@ -119,6 +133,18 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                 Return Core.Application.MainWindow
             End Get
         End Property
+        ''' <summary>The host's COM application: one object that is also the Civil application.</summary>
+        Friend Shared ReadOnly ComApplication As New Autodesk.AECC.Interop.UiLand.AeccApplication()
+        Public Shared ReadOnly Property AcadApplication As Object
+            Get
+                Return ComApplication
+            End Get
+        End Property
+        Public Shared ReadOnly Property Version As System.Version
+            Get
+                Return New System.Version(24, 0)
+            End Get
+        End Property
         ''' <summary>Shows the window and returns at once; the host's message loop keeps it usable.</summary>
         Public Shared Sub ShowModelessDialog(formToShow As System.Windows.Forms.Form)
             StandIn.HostIO.OpenWindows.Add(formToShow)
@@ -136,5 +162,15 @@ Namespace Autodesk.AutoCAD.Windows
     ''' <summary>The host's main window: a fixed screen rectangle.</summary>
     Public Class Window
         Public ReadOnly Property Bounds As New System.Drawing.Rectangle(0, 0, 1280, 800)
+        Public ReadOnly Property Location As System.Drawing.Point
+            Get
+                Return Bounds.Location
+            End Get
+        End Property
+        Public ReadOnly Property Size As System.Drawing.Size
+            Get
+                Return Bounds.Size
+            End Get
+        End Property
     End Class
 End Namespace

@@ -29,7 +29,7 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
             End If
             Return ds
         End Function
-        Friend Overrides ReadOnly Property ObjectClass As RXClass
+        Public Overrides ReadOnly Property ObjectClass As RXClass
             Get
                 Return New RXClass("AeccDb" & Me.GetType().Name, "AECC_" & Me.GetType().Name.ToUpper())
             End Get

@@ -1,5 +1,6 @@
 ' Plain stand-in for the AutoCAD host (Autodesk.AutoCAD.DatabaseServices): not Autodesk's code. One in-memory
 ' database per drawing; every object gets a handle from the database's handle seed.
+Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
 
 Namespace Autodesk.AutoCAD.DatabaseServices
@@ -142,8 +143,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overridable Function MakeComView() As Object
             Throw New NotImplementedException("DBObject.AcadObject for " & Me.GetType().Name)
         End Function
-        Friend Overridable ReadOnly Property ObjectClass As RXClass
+        ''' <summary>The class named by the type's RXClassName attribute, else "AcDb" and the type name.</summary>
+        Public Overridable ReadOnly Property ObjectClass As RXClass
             Get
+                Dim a = CType(Attribute.GetCustomAttribute(Me.GetType(), GetType(RXClassNameAttribute)), RXClassNameAttribute)
+                If a IsNot Nothing Then Return New RXClass(a.Name, a.DxfName)
                 Return New RXClass("AcDb" & Me.GetType().Name, Me.GetType().Name.ToUpper())
             End Get
         End Property
@@ -210,6 +214,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend ReadOnly BlockTable As BlockTable
         Friend ReadOnly ModelSpace As BlockTableRecord
         Friend ReadOnly Layers As LayerTable
+        Private ReadOnly pScales As ObjectContextCollection
+        Private pCannoscale As AnnotationScale
         Public Property Filename As String = ""
 
         Public Sub New()
@@ -217,10 +223,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             BlockTable = New BlockTable()
             AddObject(BlockTable)
             ModelSpace = New BlockTableRecord() With {.Name = BlockTableRecord.ModelSpace}
-            AddObject(ModelSpace)
+            BlockTable.Add(ModelSpace)
             Layers = New LayerTable()
             AddObject(Layers)
             Layers.Add(New LayerTableRecord() With {.Name = "0", .ColorIndex = 7})
+            pScales = New ObjectContextCollection(Me, "ACDB_ANNOTATIONSCALES",
+                {1, 10, 20, 50, 100, 200, 250, 500, 1000, 2000, 5000}.Select(Function(n) New AnnotationScale("1:" & n, 1, n)))
+            pCannoscale = pScales.Items(0)
         End Sub
 
         ''' <summary>Gives the object the next handle and makes it part of this drawing.</summary>
@@ -253,6 +262,21 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Get
                 Return ModelSpace.ObjectId
             End Get
+        End Property
+        Public ReadOnly Property ObjectContextManager As ObjectContextManager
+            Get
+                Return New ObjectContextManager(pScales)
+            End Get
+        End Property
+        ''' <summary>The current annotation scale (initially "1:1").</summary>
+        Public Property Cannoscale As AnnotationScale
+            Get
+                Return pCannoscale
+            End Get
+            Set(value As AnnotationScale)
+                If value Is Nothing Then Throw New Runtime.Exception("eNullObjectPointer")
+                pCannoscale = value
+            End Set
         End Property
         Public ReadOnly Property Handseed As Handle
             Get
@@ -395,22 +419,34 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Name As String = ""
     End Class
 
+    <RXClassName("AcDbBlockTable", "TABLE")>
     Public Class BlockTable
         Inherits SymbolTable
     End Class
 
+    <RXClassName("AcDbLayerTable", "TABLE")>
     Public Class LayerTable
         Inherits SymbolTable
     End Class
 
+    <RXClassName("AcDbLayerTableRecord", "LAYER")>
     Public Class LayerTableRecord
         Inherits SymbolTableRecord
         Public Property ColorIndex As Short = 7
+        Public Property Color As Colors.Color
+            Get
+                Return Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, ColorIndex)
+            End Get
+            Set(value As Colors.Color)
+                ColorIndex = value.ColorIndex
+            End Set
+        End Property
         Public Property IsOff As Boolean
         Public Property IsFrozen As Boolean
         Public Property IsLocked As Boolean
     End Class
 
+    <RXClassName("AcDbBlockTableRecord", "BLOCK_RECORD")>
     Public Class BlockTableRecord
         Inherits SymbolTableRecord
         Public Const ModelSpace As String = "*Model_Space"
@@ -444,6 +480,197 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return If(pOwner Is Nothing, ObjectId.Null, pOwner.ObjectId)
             End Get
         End Property
+        Public Property Color As Colors.Color
+            Get
+                Return Colors.Color.FromColorIndex(If(ColorIndex = 256, Colors.ColorMethod.ByLayer, If(ColorIndex = 0, Colors.ColorMethod.ByBlock, Colors.ColorMethod.ByAci)), CShort(ColorIndex))
+            End Get
+            Set(value As Colors.Color)
+                ColorIndex = value.ColorIndex
+            End Set
+        End Property
+        Public Overridable Sub GetStretchPoints(points As Point3dCollection)
+        End Sub
+        ''' <summary>The box around the stretch points.</summary>
+        Public Overridable ReadOnly Property GeometricExtents As Extents3d
+            Get
+                Dim pts As New Point3dCollection()
+                GetStretchPoints(pts)
+                Return Extents3d.FromPoints(pts.Cast(Of Point3d)())
+            End Get
+        End Property
+        Public Overridable Sub TransformBy(transform As Matrix3d)
+            Throw New NotImplementedException("Entity.TransformBy for " & Me.GetType().Name)
+        End Sub
+        ''' <summary>Adds the plan intersections of two curves (as points on this one); other entities have none.</summary>
+        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, points As Point3dCollection, thisGraphicSystemMarker As IntPtr, otherGraphicSystemMarker As IntPtr)
+            Dim a As Curve = TryCast(Me, Curve), b As Curve = TryCast(entityPointer, Curve)
+            If a Is Nothing OrElse b Is Nothing Then Return
+            For Each p As Point3d In a.IntersectPoints(b, intersectType)
+                If Not points.Contains(p) Then points.Add(p)
+            Next
+        End Sub
+    End Class
+
+    Public Class ObjectIdCollection
+        Implements IEnumerable
+        Private ReadOnly pItems As New List(Of ObjectId)
+        Public Sub New()
+        End Sub
+        Public Sub New(ids As ObjectId())
+            pItems.AddRange(ids)
+        End Sub
+        Public Function Add(value As ObjectId) As Integer
+            pItems.Add(value)
+            Return pItems.Count - 1
+        End Function
+        Public Sub Remove(value As ObjectId)
+            pItems.Remove(value)
+        End Sub
+        Public Function Contains(value As ObjectId) As Boolean
+            Return pItems.Contains(value)
+        End Function
+        Public ReadOnly Property Count As Integer
+            Get
+                Return pItems.Count
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(index As Integer) As ObjectId
+            Get
+                Return pItems(index)
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return pItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Enum LineWeight
+        ByLineWeightDefault = -3
+        ByBlock = -2
+        ByLayer = -1
+    End Enum
+
+    Public Enum DxfCode
+        Start = 0
+        Text = 1
+        BlockName = 2
+        Handle = 5
+        LinetypeName = 6
+        LayerName = 8
+        Color = 62
+    End Enum
+
+    ''' <summary>A DXF group code with its value (selection filters).</summary>
+    Public Structure TypedValue
+        Public ReadOnly Property TypeCode As Short
+        Public ReadOnly Property Value As Object
+        Public Sub New(typeCode As Integer, value As Object)
+            Me.TypeCode = CShort(typeCode)
+            Me.Value = value
+        End Sub
+    End Structure
+
+    Public Class AnnotationScale
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property PaperUnits As Double
+        Public ReadOnly Property DrawingUnits As Double
+        Friend Sub New(name As String, paperUnits As Double, drawingUnits As Double)
+            Me.Name = name
+            Me.PaperUnits = paperUnits
+            Me.DrawingUnits = drawingUnits
+        End Sub
+        Public ReadOnly Property Scale As Double
+            Get
+                Return PaperUnits / DrawingUnits
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The annotation scales of a drawing; CurrentContext is the drawing's Cannoscale.</summary>
+    Public Class ObjectContextCollection
+        Implements IEnumerable
+        Private ReadOnly pDatabase As Database
+        Friend ReadOnly Items As List(Of AnnotationScale)
+        Public ReadOnly Property Name As String
+        Friend Sub New(db As Database, name As String, scales As IEnumerable(Of AnnotationScale))
+            pDatabase = db
+            Me.Name = name
+            Items = scales.ToList()
+        End Sub
+        Public Property CurrentContext As AnnotationScale
+            Get
+                Return pDatabase.Cannoscale
+            End Get
+            Set(value As AnnotationScale)
+                pDatabase.Cannoscale = value
+            End Set
+        End Property
+        Public Function HasContext(contextName As String) As Boolean
+            Return GetContext(contextName) IsNot Nothing
+        End Function
+        Public Function GetContext(contextName As String) As AnnotationScale
+            Return Items.FirstOrDefault(Function(s) String.Equals(s.Name, contextName, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Items.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class ObjectContextManager
+        Private ReadOnly pScales As ObjectContextCollection
+        Friend Sub New(scales As ObjectContextCollection)
+            pScales = scales
+        End Sub
+        ''' <summary>"ACDB_ANNOTATIONSCALES" gives the annotation scales; other names give Nothing.</summary>
+        Public Function GetContextCollection(collectionName As String) As ObjectContextCollection
+            Return If(String.Equals(collectionName, pScales.Name, StringComparison.OrdinalIgnoreCase), pScales, Nothing)
+        End Function
+    End Class
+
+End Namespace
+
+Namespace Autodesk.AutoCAD.Colors
+
+    Public Enum ColorMethod
+        ByLayer = 192
+        ByBlock = 193
+        ByColor = 194
+        ByAci = 195
+        Foreground = 197
+        None = 200
+    End Enum
+
+    Public Class Color
+        Public ReadOnly Property ColorMethod As ColorMethod
+        Public ReadOnly Property ColorIndex As Short
+        Private Sub New(method As ColorMethod, index As Short)
+            ColorMethod = method
+            ColorIndex = index
+        End Sub
+        ''' <summary>ByLayer gives index 256 and ByBlock 0 whatever index is passed.</summary>
+        Public Shared Function FromColorIndex(method As ColorMethod, index As Short) As Color
+            Select Case method
+                Case ColorMethod.ByLayer
+                    Return New Color(method, 256)
+                Case ColorMethod.ByBlock
+                    Return New Color(method, 0)
+                Case Else
+                    Return New Color(method, index)
+            End Select
+        End Function
+        Public ReadOnly Property IsByLayer As Boolean
+            Get
+                Return ColorMethod = ColorMethod.ByLayer
+            End Get
+        End Property
+        Public ReadOnly Property IsByBlock As Boolean
+            Get
+                Return ColorMethod = ColorMethod.ByBlock
+            End Get
+        End Property
+        Public Overrides Function ToString() As String
+            Return If(IsByLayer, "BYLAYER", If(IsByBlock, "BYBLOCK", ColorIndex.ToString()))
+        End Function
     End Class
 
 End Namespace

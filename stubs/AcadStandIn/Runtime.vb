@@ -46,4 +46,16 @@ Namespace Autodesk.AutoCAD.Runtime
         End Sub
     End Class
 
+    ''' <summary>The runtime class name and DXF name a drawing object class reports through ObjectClass.</summary>
+    <AttributeUsage(AttributeTargets.Class)>
+    Friend NotInheritable Class RXClassNameAttribute
+        Inherits Attribute
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property DxfName As String
+        Public Sub New(name As String, dxfName As String)
+            Me.Name = name
+            Me.DxfName = dxfName
+        End Sub
+    End Class
+
 End Namespace

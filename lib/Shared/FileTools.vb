@@ -1,0 +1,6 @@
+Namespace TORTERIO.[Shared].Files
+
+    Public NotInheritable Class FileTools
+    End Class
+
+End Namespace

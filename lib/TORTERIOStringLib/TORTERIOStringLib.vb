@@ -1,0 +1,9 @@
+Namespace TORTERIO.TORTERIOStringLib
+
+    Public NotInheritable Class TextHelper
+    End Class
+
+    Public NotInheritable Class TORTERIOStringLib
+    End Class
+
+End Namespace

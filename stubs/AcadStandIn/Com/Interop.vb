@@ -1,0 +1,151 @@
+' Plain stand-in for the AutoCAD host's COM API (Autodesk.AutoCAD.Interop and .Interop.Common): not Autodesk's
+' code, only the members the plug-in reaches. The COM types are classes in single-inheritance chains, so one
+' object is at once e.g. IAcadDocument, AcadDocument and the Civil IAeccDocument.
+Imports Autodesk.AutoCAD.Interop.Common
+
+Namespace Autodesk.AutoCAD.Interop
+
+    Public Class IAcadApplication
+        Public Overridable ReadOnly Property ActiveDocument As AcadDocument
+            Get
+                Dim doc = ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                Return If(doc Is Nothing, Nothing, CType(doc.AcadDocument, AcadDocument))
+            End Get
+        End Property
+    End Class
+
+    Public Class AcadApplication
+        Inherits IAcadApplication
+        ''' <summary>The Civil application is this same object.</summary>
+        Public Overridable Function GetInterfaceObject(ProgID As String) As Object
+            If ProgID.ToUpperInvariant() Like "AECCXUILAND.AECCAPPLICATION*" Then Return Me
+            Throw New System.Runtime.InteropServices.COMException("Problem in loading application " & ProgID)
+        End Function
+        Public Overridable Sub Update()
+            Throw New NotImplementedException("AcadApplication.Update")
+        End Sub
+    End Class
+
+    Public Class IAcadDocument
+        Friend Doc As ApplicationServices.Document
+        Public Overridable ReadOnly Property Application As AcadApplication
+            Get
+                Return ApplicationServices.Application.ComApplication
+            End Get
+        End Property
+        Public Overridable ReadOnly Property FullName As String
+            Get
+                Return Doc.Database.Filename
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Name As String
+            Get
+                Return Doc.Name
+            End Get
+        End Property
+        Public Overridable Function HandleToObject(Handle As String) As Object
+            Throw New NotImplementedException("IAcadDocument.HandleToObject")
+        End Function
+        Public Overridable Sub Close(Optional SaveChanges As Object = Nothing, Optional FileName As Object = Nothing)
+            Throw New NotImplementedException("IAcadDocument.Close")
+        End Sub
+    End Class
+
+    Public Class AcadDocument
+        Inherits IAcadDocument
+        Public Event BeginDocClose(ByRef Cancel As Boolean)
+        Public Event Deactivate()
+        Public Overridable ReadOnly Property Database As AcadDatabase
+            Get
+                Throw New NotImplementedException("AcadDocument.Database")
+            End Get
+        End Property
+        Public Overridable ReadOnly Property ModelSpace As AcadModelSpace
+            Get
+                Throw New NotImplementedException("AcadDocument.ModelSpace")
+            End Get
+        End Property
+    End Class
+
+End Namespace
+
+Namespace Autodesk.AutoCAD.Interop.Common
+
+    ''' <summary>Base of every COM drawing object; DbObject is the managed object it shows.</summary>
+    Public Class AcadObject
+        Friend DbObject As Autodesk.AutoCAD.DatabaseServices.DBObject
+        Public Overridable ReadOnly Property Application As Object
+            Get
+                Throw New NotImplementedException("AcadObject.Application")
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Document As Object
+            Get
+                Throw New NotImplementedException("AcadObject.Document")
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Handle As String
+            Get
+                Throw New NotImplementedException("AcadObject.Handle")
+            End Get
+        End Property
+        Public Overridable ReadOnly Property ObjectID As Long
+            Get
+                Throw New NotImplementedException("AcadObject.ObjectID")
+            End Get
+        End Property
+        Public Overridable ReadOnly Property ObjectName As String
+            Get
+                Throw New NotImplementedException("AcadObject.ObjectName")
+            End Get
+        End Property
+        Public Overridable Sub Delete()
+            Throw New NotImplementedException("AcadObject.Delete")
+        End Sub
+    End Class
+
+    Public Class AcadEntity
+        Inherits AcadObject
+        Public Overridable Property Layer As String
+            Get
+                Throw New NotImplementedException("AcadEntity.Layer")
+            End Get
+            Set(value As String)
+                Throw New NotImplementedException("AcadEntity.Layer")
+            End Set
+        End Property
+        Public Overridable Property Visible As Boolean
+            Get
+                Throw New NotImplementedException("AcadEntity.Visible")
+            End Get
+            Set(value As Boolean)
+                Throw New NotImplementedException("AcadEntity.Visible")
+            End Set
+        End Property
+        Public Overridable Function Copy() As Object
+            Throw New NotImplementedException("AcadEntity.Copy")
+        End Function
+        Public Overridable Sub Update()
+            Throw New NotImplementedException("AcadEntity.Update")
+        End Sub
+    End Class
+
+    Public Class IAcadLWPolyline
+        Inherits AcadEntity
+    End Class
+
+    Public Class AcadLWPolyline
+        Inherits IAcadLWPolyline
+    End Class
+
+    Public Class AcadModelSpace
+        Inherits AcadObject
+        Public Overridable Function AddLightWeightPolyline(VerticesList As Object) As AcadLWPolyline
+            Throw New NotImplementedException("AcadModelSpace.AddLightWeightPolyline")
+        End Function
+    End Class
+
+    Public Class AcadDatabase
+    End Class
+
+End Namespace
