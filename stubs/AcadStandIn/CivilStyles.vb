@@ -29,6 +29,9 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
             End If
             Return ds
         End Function
+        Friend Overrides Function MakeComView() As Object
+            Return StandIn.Civil.MakeStyleView(Me)
+        End Function
         Public Overrides ReadOnly Property ObjectClass As RXClass
             Get
                 Return New RXClass("AeccDb" & Me.GetType().Name, "AECC_" & Me.GetType().Name.ToUpper())
@@ -228,6 +231,56 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
         Public Function GetDisplayStyleSection() As DisplayStyle
             Return Component("Section", "")
         End Function
+    End Class
+
+    ''' <summary>Label styles; each kind of label has its own class.</summary>
+    Public Class LabelStyle
+        Inherits StyleBase
+    End Class
+    Public Class MajorStationLabelStyle
+        Inherits LabelStyle
+    End Class
+    Public Class MinorStationLabelStyle
+        Inherits LabelStyle
+    End Class
+    Public Class SampleLineLabelStyle
+        Inherits LabelStyle
+    End Class
+    Public Class ContourLabelStyle
+        Inherits LabelStyle
+    End Class
+    Public Class MajorOffsetLabelStyle
+        Inherits LabelStyle
+    End Class
+    Public Class AlignmentLabelStyleSet
+        Inherits StyleBase
+    End Class
+    Public Class ProfileLabelStyleSet
+        Inherits StyleBase
+    End Class
+    Public Class SectionLabelStyleSet
+        Inherits StyleBase
+    End Class
+    Public Class ProfileViewBandStyleSet
+        Inherits StyleBase
+    End Class
+    Public Class SectionViewBandStyleSet
+        Inherits StyleBase
+    End Class
+    Public Class GroupPlotStyle
+        Inherits StyleBase
+    End Class
+    Public Class SheetStyle
+        Inherits StyleBase
+    End Class
+    Public Class ProfileDataBandStyle
+        Inherits StyleBase
+    End Class
+    Public Class VerticalGeometryBandStyle
+        Inherits StyleBase
+    End Class
+    Public Class SuperElevationBandStyle
+        Inherits StyleBase
     End Class
 
 End Namespace

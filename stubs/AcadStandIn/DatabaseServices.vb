@@ -140,8 +140,18 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return pComView
             End Get
         End Property
+        ''' <summary>A plain COM object for this object: a light-weight polyline, an entity or an object.</summary>
         Friend Overridable Function MakeComView() As Object
-            Throw New NotImplementedException("DBObject.AcadObject for " & Me.GetType().Name)
+            Dim com As Interop.Common.AcadObject
+            If TypeOf Me Is Polyline Then
+                com = New Interop.Common.AcadLWPolyline()
+            ElseIf TypeOf Me Is Entity Then
+                com = New Interop.Common.AcadEntity()
+            Else
+                com = New Interop.Common.AcadObject()
+            End If
+            com.DbObject = Me
+            Return com
         End Function
         ''' <summary>The class named by the type's RXClassName attribute, else "AcDb" and the type name.</summary>
         Public Overridable ReadOnly Property ObjectClass As RXClass

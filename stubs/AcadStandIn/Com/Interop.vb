@@ -43,8 +43,13 @@ Namespace Autodesk.AutoCAD.Interop
                 Return Doc.Name
             End Get
         End Property
+        ''' <summary>The COM object of the drawing object with this hex handle; an unknown handle throws.</summary>
         Public Overridable Function HandleToObject(Handle As String) As Object
-            Throw New NotImplementedException("IAcadDocument.HandleToObject")
+            Dim id As DatabaseServices.ObjectId
+            If Not Doc.Database.TryGetObjectId(New DatabaseServices.Handle(Convert.ToInt64(Handle, 16)), id) OrElse id.IsErased Then
+                Throw New System.Runtime.InteropServices.COMException("Unknown handle " & Handle)
+            End If
+            Return DatabaseServices.Transaction.Open(id).AcadObject
         End Function
         Public Overridable Sub Close(Optional SaveChanges As Object = Nothing, Optional FileName As Object = Nothing)
             Throw New NotImplementedException("IAcadDocument.Close")
@@ -55,9 +60,11 @@ Namespace Autodesk.AutoCAD.Interop
         Inherits IAcadDocument
         Public Event BeginDocClose(ByRef Cancel As Boolean)
         Public Event Deactivate()
+        Private pDatabase As Autodesk.AECC.Interop.Land.IAeccDatabase
         Public Overridable ReadOnly Property Database As AcadDatabase
             Get
-                Throw New NotImplementedException("AcadDocument.Database")
+                If pDatabase Is Nothing Then pDatabase = New Autodesk.AECC.Interop.Land.IAeccDatabase With {.Doc = Doc}
+                Return pDatabase
             End Get
         End Property
         Public Overridable ReadOnly Property ModelSpace As AcadModelSpace
@@ -76,31 +83,36 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Friend DbObject As Autodesk.AutoCAD.DatabaseServices.DBObject
         Public Overridable ReadOnly Property Application As Object
             Get
-                Throw New NotImplementedException("AcadObject.Application")
+                Return ApplicationServices.Application.ComApplication
             End Get
         End Property
         Public Overridable ReadOnly Property Document As Object
             Get
-                Throw New NotImplementedException("AcadObject.Document")
+                Return StandIn.Civil.DocumentOf(DbObject.Database)
             End Get
         End Property
         Public Overridable ReadOnly Property Handle As String
             Get
-                Throw New NotImplementedException("AcadObject.Handle")
+                Return Hex(DbObject.Handle.Value)
             End Get
         End Property
         Public Overridable ReadOnly Property ObjectID As Long
             Get
-                Throw New NotImplementedException("AcadObject.ObjectID")
+                Return DbObject.Handle.Value
             End Get
         End Property
         Public Overridable ReadOnly Property ObjectName As String
             Get
-                Throw New NotImplementedException("AcadObject.ObjectName")
+                Return DbObject.ObjectClass.Name
+            End Get
+        End Property
+        Friend ReadOnly Property IsErased As Boolean
+            Get
+                Return DbObject Is Nothing OrElse DbObject.IsErased
             End Get
         End Property
         Public Overridable Sub Delete()
-            Throw New NotImplementedException("AcadObject.Delete")
+            DbObject.Erase()
         End Sub
     End Class
 
@@ -108,18 +120,18 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Inherits AcadObject
         Public Overridable Property Layer As String
             Get
-                Throw New NotImplementedException("AcadEntity.Layer")
+                Return CType(DbObject, DatabaseServices.Entity).Layer
             End Get
             Set(value As String)
-                Throw New NotImplementedException("AcadEntity.Layer")
+                CType(DbObject, DatabaseServices.Entity).Layer = value
             End Set
         End Property
         Public Overridable Property Visible As Boolean
             Get
-                Throw New NotImplementedException("AcadEntity.Visible")
+                Return CType(DbObject, DatabaseServices.Entity).Visible
             End Get
             Set(value As Boolean)
-                Throw New NotImplementedException("AcadEntity.Visible")
+                CType(DbObject, DatabaseServices.Entity).Visible = value
             End Set
         End Property
         Public Overridable Function Copy() As Object
@@ -145,7 +157,9 @@ Namespace Autodesk.AutoCAD.Interop.Common
         End Function
     End Class
 
+    ''' <summary>The COM view of a drawing's database (the Civil database is the same object).</summary>
     Public Class AcadDatabase
+        Friend Doc As ApplicationServices.Document
     End Class
 
 End Namespace

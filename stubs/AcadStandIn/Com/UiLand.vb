@@ -22,82 +22,82 @@ Namespace Autodesk.AECC.Interop.UiLand
         Inherits AcadDocument
         Public Overridable ReadOnly Property AlignmentLabelStyles As IAeccAlignmentLabelStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.AlignmentLabelStyles")
+                Return New IAeccAlignmentLabelStyles With {.Db = Doc.Database}
             End Get
         End Property
         Public Overridable ReadOnly Property AlignmentLabelStyleSets As IAeccAlignmentLabelStyleSets
             Get
-                Throw New NotImplementedException("IAeccDocument.AlignmentLabelStyleSets")
+                Return New IAeccAlignmentLabelStyleSets With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.AlignmentLabelStyleSet)}
             End Get
         End Property
         Public Overridable ReadOnly Property AlignmentStyles As IAeccAlignmentStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.AlignmentStyles")
+                Return New IAeccAlignmentStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.AlignmentStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property GroupPlotStyles As IAeccGroupPlotStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.GroupPlotStyles")
+                Return New IAeccGroupPlotStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.GroupPlotStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property LandProfileStyles As IAeccProfileStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.LandProfileStyles")
+                Return New IAeccProfileStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.ProfileStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property ProfileLabelStyleSets As IAeccProfileLabelStyleSets
             Get
-                Throw New NotImplementedException("IAeccDocument.ProfileLabelStyleSets")
+                Return New IAeccProfileLabelStyleSets With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.ProfileLabelStyleSet)}
             End Get
         End Property
         Public Overridable ReadOnly Property ProfileViewBandStyles As IAeccProfileViewBandStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.ProfileViewBandStyles")
+                Return New IAeccProfileViewBandStyles With {.Db = Doc.Database}
             End Get
         End Property
         Public Overridable ReadOnly Property ProfileViewBandStyleSets As IAeccProfileViewBandStyleSets
             Get
-                Throw New NotImplementedException("IAeccDocument.ProfileViewBandStyleSets")
+                Return New IAeccProfileViewBandStyleSets With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.ProfileViewBandStyleSet)}
             End Get
         End Property
         Public Overridable ReadOnly Property ProfileViewStyles As IAeccProfileViewStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.ProfileViewStyles")
+                Return New IAeccProfileViewStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.ProfileViewStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property SampleLineLabelStyles As IAeccLabelStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SampleLineLabelStyles")
+                Return New IAeccLabelStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SampleLineLabelStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property SampleLineStyles As IAeccSampleLineStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SampleLineStyles")
+                Return New IAeccSampleLineStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SampleLineStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property SectionLabelStyles As IAeccSectionLabelStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SectionLabelStyles")
+                Return New IAeccSectionLabelStyles With {.Db = Doc.Database}
             End Get
         End Property
         Public Overridable ReadOnly Property SectionLabelStyleSets As IAeccSectionLabelStyleSets
             Get
-                Throw New NotImplementedException("IAeccDocument.SectionLabelStyleSets")
+                Return New IAeccSectionLabelStyleSets With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SectionLabelStyleSet)}
             End Get
         End Property
         Public Overridable ReadOnly Property SectionStyles As IAeccSectionStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SectionStyles")
+                Return New IAeccSectionStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SectionStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property SectionViewBandStyleSets As IAeccSectionViewBandStyleSets
             Get
-                Throw New NotImplementedException("IAeccDocument.SectionViewBandStyleSets")
+                Return New IAeccSectionViewBandStyleSets With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SectionViewBandStyleSet)}
             End Get
         End Property
         Public Overridable ReadOnly Property SectionViewStyles As IAeccSectionViewStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SectionViewStyles")
+                Return New IAeccSectionViewStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SectionViewStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property Settings As IAeccSettingsRoot
@@ -107,27 +107,27 @@ Namespace Autodesk.AECC.Interop.UiLand
         End Property
         Public Overridable ReadOnly Property SheetStyles As IAeccSheetStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SheetStyles")
+                Return New IAeccSheetStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SheetStyle)}
             End Get
         End Property
         Public Overridable ReadOnly Property Sites As IAeccSites
             Get
-                Throw New NotImplementedException("IAeccDocument.Sites")
+                Return New IAeccSites With {.Db = Doc.Database}
             End Get
         End Property
         Public Overridable ReadOnly Property SurfaceLabelStyles As IAeccSurfaceLabelStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SurfaceLabelStyles")
+                Return New IAeccSurfaceLabelStyles With {.Db = Doc.Database}
             End Get
         End Property
         Public Overridable ReadOnly Property Surfaces As AeccSurfaces
             Get
-                Throw New NotImplementedException("IAeccDocument.Surfaces")
+                Return New AeccSurfaces With {.Db = Doc.Database}
             End Get
         End Property
         Public Overridable ReadOnly Property SurfaceStyles As AeccSurfaceStyles
             Get
-                Throw New NotImplementedException("IAeccDocument.SurfaceStyles")
+                Return New AeccSurfaceStyles With {.Db = Doc.Database, .ManagedType = GetType(Autodesk.Civil.DatabaseServices.Styles.SurfaceStyle)}
             End Get
         End Property
     End Class
