@@ -169,7 +169,7 @@ Public Class F_ProfileCreate
 
                 Dim PromptKeywordOptions As New PromptKeywordOptions(vbCr & "Punkte definieren über: ")
                 PromptKeywordOptions.Keywords.Add(("Zeigen"))
-                PromptKeywordOptions.Keywords.Add(("maximalabstand zu Achse"))
+                PromptKeywordOptions.Keywords.Add("Achse", "Achse", "maximalabstand zu Achse")
                 PromptKeywordOptions.AllowArbitraryInput = False
                 PromptKeywordOptions.AppendKeywordsToMessage = True
                 Dim PromptResultKeywords As PromptResult = pAcadDoc.Editor.GetKeywords(PromptKeywordOptions)
@@ -238,10 +238,10 @@ Public Class F_ProfileCreate
                         Case Else
                             RetVal = False
                     End Select
-
-                    ' Applies the two-point rule to every keyword branch.
-                    RetVal = RetVal AndAlso Not TxtIDsInDist.Count < 2
                 End If
+
+                ' Applies the two-point rule to every keyword branch and to a cancelled prompt.
+                RetVal = RetVal AndAlso Not TxtIDsInDist.Count < 2
 
                 Me.Visible = True
             End If
@@ -578,9 +578,17 @@ Public Class F_ProfileCreate
         End Try
     End Sub
     Private Sub CMD_CreateProfileFromPolyline_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_CreateProfileFromPolyline.Click
-        ' Creation from a polyline in the profile view is delegated entirely. The form is passed
-        ' along so new rows can reach this grid.
+        ' Creation from a polyline in the profile view is delegated; the profile it committed to the
+        ' axis is then added to this grid.
+        Dim AeccAlignment As IAeccAlignment = HMapDGMV2.HMapAlignment.getAlignmentByName(pAeccDoc, Me.COMB_AlignmentSelect.Text)
+        Dim ProfilesBefore As New List(Of Object)
+        If Not AeccAlignment Is Nothing Then ProfilesBefore.AddRange(AeccAlignment.Profiles.Cast(Of Object))
         AcadVersionSpecific.CreateProfileFromPolyline(pAcadDoc, pAeccDoc, Me)
+        If Not AeccAlignment Is Nothing Then
+            For Each NewProfile As IAeccProfile In AeccAlignment.Profiles
+                If Not ProfilesBefore.Contains(NewProfile) Then LstProfileItem.addToDatagrid(New LstProfileItem(NewProfile), Me.DGV_Profiles)
+            Next
+        End If
     End Sub
     Private Sub CMD_ProfileErase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_ProfileErase.Click
         LstProfileItem.removeFromDatagrid(Me.DGV_Profiles)
@@ -607,7 +615,7 @@ Public Class F_ProfileCreate
                 Dim ProfilesUpper As Integer = AeccAlignment.Profiles.Count - 1
                 ' Runs downward so that removing a profile does not shift the indices still to be
                 ' visited.
-                For profpntr As Integer = ProfilesUpper - 1 To 0 Step -1
+                For profpntr As Integer = ProfilesUpper To 0 Step -1
                     Dim pAeccProfile As IAeccProfile = AeccAlignment.Profiles.Item(profpntr)
 
                     ' The comparison ignores case. A profile whose row was deleted from the grid

@@ -16,6 +16,8 @@ Friend Module TestHost
     ''' <summary>Loads the plug-in once (NETLOAD: Initialize and the commands).</summary>
     Friend Sub LoadPlugin()
         If pLoaded Then Return
+        ' Settings the plug-in saves go to a folder of this run, not the user's.
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(IO.Path.GetTempPath(), "hmap-tests-" & Process.GetCurrentProcess().Id))
         StandIn.Host.Netload(GetType(TORTERIO.HMap.HMapDGM).Assembly)
         pLoaded = True
     End Sub

@@ -276,6 +276,9 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
     Public Class ProfileDataBandStyle
         Inherits StyleBase
     End Class
+    Public Class SectionDataBandStyle
+        Inherits StyleBase
+    End Class
     Public Class VerticalGeometryBandStyle
         Inherits StyleBase
     End Class

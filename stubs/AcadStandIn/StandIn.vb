@@ -133,10 +133,18 @@ Namespace StandIn
     ''' Reads a drawing of the stand-in's own plain-text format. One record a line, fields separated by "|"
     ''' (blanks around them are ignored); empty lines and lines starting with "#" are skipped:
     '''   layer | NAME | COLOR                     a layer with its colour index (1-255)
-    '''   style | CLASS | NAME                     a Civil style of that class (TableStyle, AlignmentStyle, ...)
+    '''   style | CLASS | NAME                     a Civil style of that class (TableStyle, AlignmentStyle, ...;
+    '''                                            label and band style sets too, e.g. AlignmentLabelStyleSet)
+    '''   description | TEXT                       the description of the style above
     '''   component | VIEW | COMPONENT | LAYER     the layer of a display component of the style above;
     '''                                            VIEW is Plan, Model, Section or Profile, COMPONENT a member
     '''                                            of the style's display-style enum (empty where it has none)
+    '''   entry | KIND | STYLE | VALUE             an entry of the label or band style set above: for an
+    '''                                            AlignmentLabelStyleSet KIND Major or Minor, a station label
+    '''                                            style and its increment; for a Profile- or SectionViewBandStyleSet
+    '''                                            the band style's class (ProfileDataBandStyle, SectionDataBandStyle,
+    '''                                            ...), its name and the gap; for a SectionLabelStyleSet the label
+    '''                                            style's class (MajorOffsetLabelStyle), its name and the increment
     ''' </summary>
     Public NotInheritable Class DrawingFile
         Public Shared Function Read(fileName As String) As Document
@@ -158,9 +166,16 @@ Namespace StandIn
                         style = CType(Activator.CreateInstance(t), StyleBase)
                         style.Name = f(2)
                         db.AddObject(style)
+                    Case "description"
+                        If style Is Nothing Then Throw New InvalidDataException(fileName & ":" & lineNo & ": description before any style")
+                        style.Description = f(1)
                     Case "component"
                         If style Is Nothing Then Throw New InvalidDataException(fileName & ":" & lineNo & ": component before any style")
                         style.Component(f(1), f(2)).Layer = f(3)
+                    Case "entry"
+                        Dim entries = If(style Is Nothing, Nothing, CivilStyleArgs.EntriesOf(style))
+                        If entries Is Nothing Then Throw New InvalidDataException(fileName & ":" & lineNo & ": entry without a label or band style set")
+                        entries.Add(New StyleSetEntry With {.Kind = f(1), .StyleName = f(2), .Value = Double.Parse(f(3), Globalization.CultureInfo.InvariantCulture)})
                     Case Else
                         Throw New InvalidDataException(fileName & ":" & lineNo & ": unknown record " & f(0))
                 End Select

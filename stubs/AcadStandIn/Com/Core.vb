@@ -67,6 +67,7 @@ Namespace StandIn
             {"GroupPlotStyle", GetType(Autodesk.AECC.Interop.Land.AeccGroupPlotStyle)},
             {"SheetStyle", GetType(Autodesk.AECC.Interop.Land.IAeccSheetStyle)},
             {"ProfileDataBandStyle", GetType(Autodesk.AECC.Interop.Land.IAeccBandProfileDataStyle)},
+            {"SectionDataBandStyle", GetType(Autodesk.AECC.Interop.Land.AeccBandStyle)},
             {"VerticalGeometryBandStyle", GetType(Autodesk.AECC.Interop.Land.IAeccBandVerticalGeometryStyle)},
             {"SuperElevationBandStyle", GetType(Autodesk.AECC.Interop.Land.IAeccBandSuperElevationStyle)},
             {"HorizontalGeometryBandStyle", GetType(Autodesk.AECC.Interop.Land.IAeccBandHorizontalGeometryStyle)}}
@@ -172,7 +173,7 @@ Namespace Autodesk.AECC.Interop.Land
             If existing IsNot Nothing Then
                 Select Case ConflictResolution
                     Case AeccStyleExportConflictResolutionMethod.AeccOverwrite
-                        CopyInto(existing)
+                        If existing IsNot Managed Then CopyInto(existing)
                         Return
                     Case AeccStyleExportConflictResolutionMethod.AeccDont
                         Return

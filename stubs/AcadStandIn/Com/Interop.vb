@@ -69,7 +69,7 @@ Namespace Autodesk.AutoCAD.Interop
         End Property
         Public Overridable ReadOnly Property ModelSpace As AcadModelSpace
             Get
-                Throw New NotImplementedException("AcadDocument.ModelSpace")
+                Return New AcadModelSpace With {.DbObject = Doc.Database.ModelSpace}
             End Get
         End Property
     End Class
@@ -152,8 +152,16 @@ Namespace Autodesk.AutoCAD.Interop.Common
 
     Public Class AcadModelSpace
         Inherits AcadObject
+        ''' <summary>A new polyline (layer 0) through the x,y pairs of a Double array; fewer than two pairs throw.</summary>
         Public Overridable Function AddLightWeightPolyline(VerticesList As Object) As AcadLWPolyline
-            Throw New NotImplementedException("AcadModelSpace.AddLightWeightPolyline")
+            Dim xy = CType(VerticesList, Double())
+            If xy.Length < 4 OrElse xy.Length Mod 2 <> 0 Then Throw New ArgumentException("A polyline needs x,y pairs of at least two vertices")
+            Dim pl As New DatabaseServices.Polyline()
+            For i As Integer = 0 To xy.Length \ 2 - 1
+                pl.AddVertexAt(i, New Geometry.Point2d(xy(2 * i), xy(2 * i + 1)), 0, 0, 0)
+            Next
+            CType(DbObject, DatabaseServices.BlockTableRecord).AppendEntity(pl)
+            Return CType(pl.AcadObject, AcadLWPolyline)
         End Function
     End Class
 

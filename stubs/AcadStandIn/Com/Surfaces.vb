@@ -2,6 +2,7 @@
 ' Interfaces and coclass interfaces are classes in single-inheritance chains, so one object converts to each type
 ' the plug-in casts it to.
 Imports Autodesk.AutoCAD.Interop.Common
+Imports Autodesk.Civil.DatabaseServices.Styles
 
 Namespace Autodesk.AECC.Interop.Land
 
@@ -84,8 +85,10 @@ Namespace Autodesk.AECC.Interop.Land
         Public Overridable Property LowerElevation As Double
     End Class
 
+    ''' <summary>A surface; its TIN data and triangles are in Tin.</summary>
     Public Class IAeccSurface
         Inherits AcadEntity
+        Friend ReadOnly Tin As New StandIn.Tin()
         Public Overridable ReadOnly Property Boundaries As AeccSurfaceBoundaries
             Get
                 Throw New NotImplementedException("IAeccSurface.Boundaries")
@@ -96,10 +99,14 @@ Namespace Autodesk.AECC.Interop.Land
         End Sub
         Public Overridable Property Name As String = ""
         Public Overridable Sub Rebuild()
-            Throw New NotImplementedException("IAeccSurface.Rebuild")
+            Tin.Build()
         End Sub
+        Public Overrides Sub Update()
+            Tin.Build()
+        End Sub
+        ''' <summary>Flat x,y,z triples from start to end: the ends and the crossings with triangle edges on the surface.</summary>
         Public Overridable Function SampleElevations(StartX As Double, StartY As Double, EndX As Double, EndY As Double) As Object
-            Throw New NotImplementedException("IAeccSurface.SampleElevations")
+            Return Tin.Sample(StartX, StartY, EndX, EndY)
         End Function
         Public Overridable Property StyleName As String = ""
     End Class
@@ -144,15 +151,28 @@ Namespace Autodesk.AECC.Interop.Land
 
     Public Class IAeccSurfaces
         Inherits StandIn.DbCollection(Of AeccSurface)
+        ''' <summary>
+        ''' A new empty TIN surface in the drawing, on the layer of the creation data (made when missing), with the
+        ''' named surface style. A blank or existing name, or an unknown style, throws.
+        ''' </summary>
         Public Overridable Function AddTinSurface(CreationData As AeccTinCreationData) As AeccTinSurface
-            Throw New NotImplementedException("IAeccSurfaces.AddTinSurface")
+            Dim name As String = CreationData.Name
+            If String.IsNullOrWhiteSpace(name) Then Throw New ArgumentException("A surface needs a name")
+            If Items.Any(Function(s) String.Equals(s.Name, name, StringComparison.OrdinalIgnoreCase)) Then Throw New ArgumentException("A surface named " & name & " exists")
+            Dim style As SurfaceStyle = Db.Objects.Values.OfType(Of SurfaceStyle)().FirstOrDefault(
+                Function(st) Not st.IsErased AndAlso String.Equals(st.Name, CreationData.Style, StringComparison.OrdinalIgnoreCase))
+            If style Is Nothing Then Throw New ArgumentException("No surface style named " & CreationData.Style)
+            Dim layer As String = If(String.IsNullOrEmpty(CreationData.Layer), "0", CreationData.Layer)
+            If Not Db.Layers.Has(layer) Then Db.Layers.Add(New Autodesk.AutoCAD.DatabaseServices.LayerTableRecord With {.Name = layer})
+            Return StandIn.Civil.Register(Db, New AeccTinSurface With {.Name = name, .StyleName = style.Name}, "AeccDbSurfaceTin", "AECC_TIN_SURFACE", layer)
         End Function
     End Class
 
     Public Class IAeccTinSurface
         Inherits AeccSurface
+        ''' <summary>Adds the points of a flat x,y,z array.</summary>
         Public Overridable Sub AddPointMultiple(Points As Object)
-            Throw New NotImplementedException("IAeccTinSurface.AddPointMultiple")
+            Tin.AddPoints(CType(Points, IEnumerable).Cast(Of Object)().Select(Function(o) CDbl(o)).ToArray())
         End Sub
         Public Overridable ReadOnly Property Breaklines As AeccSurfaceBreaklines
             Get
@@ -161,55 +181,61 @@ Namespace Autodesk.AECC.Interop.Land
         End Property
         Public Overridable ReadOnly Property DefinitionProperties As AeccTinSurfaceDefinitionProperties
             Get
-                Throw New NotImplementedException("IAeccTinSurface.DefinitionProperties")
+                Return Tin.Definition
             End Get
         End Property
+        ''' <summary>The height at X,Y, linear in the triangle holding it; a point off the surface throws.</summary>
         Public Overridable Function FindElevationAtXY(X As Double, Y As Double) As Double
-            Throw New NotImplementedException("IAeccTinSurface.FindElevationAtXY")
+            Dim z As Double
+            If Not Tin.ElevationAt(X, Y, z) Then Throw New System.Runtime.InteropServices.COMException("The point " & X & "," & Y & " is outside the surface " & Name)
+            Return z
         End Function
+        ''' <summary>Nine doubles per triangle: x,y,z of its three corners.</summary>
         Public Overridable ReadOnly Property OutputTriangles As Object
             Get
-                Throw New NotImplementedException("IAeccTinSurface.OutputTriangles")
+                Return Tin.OutputTriangles()
             End Get
         End Property
     End Class
 
     Public Class IAeccSurfaceBoundaryStyle
+        Friend Style As StyleBase
         Public Overridable Property Display3dType As AeccDisplay3dType
         Public Overridable Property DisplayInteriorBoundaries As Boolean
         Public Overridable ReadOnly Property DisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceBoundaryStyle.DisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "Border")
             End Get
         End Property
         Public Overridable ReadOnly Property DisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceBoundaryStyle.DisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "Border")
             End Get
         End Property
     End Class
 
     Public Class IAeccSurfaceContourStyle
+        Friend Style As StyleBase
         Public Overridable Property Display3dType As AeccDisplay3dType
         Public Overridable ReadOnly Property MajorContourDisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceContourStyle.MajorContourDisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "MajorContour")
             End Get
         End Property
         Public Overridable ReadOnly Property MajorContourDisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceContourStyle.MajorContourDisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "MajorContour")
             End Get
         End Property
         Public Overridable Property MajorContourInterval As Double
         Public Overridable ReadOnly Property MinorContourDisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceContourStyle.MinorContourDisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "MinorContour")
             End Get
         End Property
         Public Overridable ReadOnly Property MinorContourDisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceContourStyle.MinorContourDisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "MinorContour")
             End Get
         End Property
         Public Overridable Property MinorContourInterval As Double
@@ -217,26 +243,27 @@ Namespace Autodesk.AECC.Interop.Land
         Public Overridable Property SmoothingFactor As Integer
         Public Overridable ReadOnly Property UserContourDisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceContourStyle.UserContourDisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "UserContours")
             End Get
         End Property
         Public Overridable ReadOnly Property UserContourDisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceContourStyle.UserContourDisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "UserContours")
             End Get
         End Property
     End Class
 
     Public Class IAeccSurfaceGridStyle
+        Friend Style As StyleBase
         Public Overridable Property Display3dType As AeccDisplay3dType
         Public Overridable ReadOnly Property DisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceGridStyle.DisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "Gridded")
             End Get
         End Property
         Public Overridable ReadOnly Property DisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceGridStyle.DisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "Gridded")
             End Get
         End Property
         Public Overridable Property PrimaryGridInterval As Double
@@ -245,16 +272,17 @@ Namespace Autodesk.AECC.Interop.Land
     End Class
 
     Public Class IAeccSurfaceSlopeArrowStyle
+        Friend Style As StyleBase
         Public Overridable Property ArrowScale As Double
         Public Overridable Property Display3dType As AeccDisplay3dType
         Public Overridable ReadOnly Property DisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceSlopeArrowStyle.DisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "SlopeArrows")
             End Get
         End Property
         Public Overridable ReadOnly Property DisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceSlopeArrowStyle.DisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "SlopeArrows")
             End Get
         End Property
     End Class
@@ -264,56 +292,96 @@ Namespace Autodesk.AECC.Interop.Land
     End Class
 
     Public Class IAeccSurfaceTriangleStyle
+        Friend Style As StyleBase
         Public Overridable Property Display3dType As AeccDisplay3dType
         Public Overridable ReadOnly Property DisplayStyle2d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceTriangleStyle.DisplayStyle2d")
+                Return IAeccDisplayStyle.Of(Style, "Plan", "Triangles")
             End Get
         End Property
         Public Overridable ReadOnly Property DisplayStyle3d As IAeccDisplayStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceTriangleStyle.DisplayStyle3d")
+                Return IAeccDisplayStyle.Of(Style, "Model", "Triangles")
             End Get
         End Property
     End Class
 
+    ''' <summary>The COM view of a managed style's display style of one component in one view.</summary>
     Public Class IAeccDisplayStyle
-        Public Overridable Property Color As Object = 256
-        Public Overridable Property Layer As String = ""
-        Public Overridable Property Lineweight As Integer = -1
-        Public Overridable Property Visible As Boolean = True
+        Friend Target As DisplayStyle
+        Friend Shared Function [Of](style As StyleBase, view As String, component As String) As IAeccDisplayStyle
+            Return New IAeccDisplayStyle With {.Target = style.Component(view, component)}
+        End Function
+        Public Overridable Property Color As Object
+            Get
+                Return Target.Color
+            End Get
+            Set(value As Object)
+                Target.Color = CInt(value)
+            End Set
+        End Property
+        Public Overridable Property Layer As String
+            Get
+                Return Target.Layer
+            End Get
+            Set(value As String)
+                Target.Layer = value
+            End Set
+        End Property
+        Public Overridable Property Lineweight As Integer
+            Get
+                Return Target.Lineweight
+            End Get
+            Set(value As Integer)
+                Target.Lineweight = value
+            End Set
+        End Property
+        Public Overridable Property Visible As Boolean
+            Get
+                Return Target.Visible
+            End Get
+            Set(value As Boolean)
+                Target.Visible = value
+            End Set
+        End Property
     End Class
 
+    ''' <summary>A surface style: the managed SurfaceStyle holds the display styles; this view keeps the other component settings.</summary>
     Public Class IAeccSurfaceStyle
         Inherits IAeccStyle
+        Private ReadOnly pParts As New Dictionary(Of String, Object)
+        Private Function Part(Of T)(name As String, make As Func(Of T)) As T
+            If Not pParts.ContainsKey(name) Then pParts(name) = make()
+            Return CType(pParts(name), T)
+        End Function
         Public Overridable ReadOnly Property BoundaryStyle As IAeccSurfaceBoundaryStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceStyle.BoundaryStyle")
+                Return Part("BoundaryStyle", Function() New IAeccSurfaceBoundaryStyle With {.Style = Managed})
             End Get
         End Property
         Public Overridable ReadOnly Property ContourStyle As IAeccSurfaceContourStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceStyle.ContourStyle")
+                Return Part("ContourStyle", Function() New IAeccSurfaceContourStyle With {.Style = Managed})
             End Get
         End Property
         Public Overridable ReadOnly Property GridStyle As IAeccSurfaceGridStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceStyle.GridStyle")
+                Return Part("GridStyle", Function() New IAeccSurfaceGridStyle With {.Style = Managed})
             End Get
         End Property
         Public Overridable ReadOnly Property SlopeArrowStyle As IAeccSurfaceSlopeArrowStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceStyle.SlopeArrowStyle")
+                Return Part("SlopeArrowStyle", Function() New IAeccSurfaceSlopeArrowStyle With {.Style = Managed})
             End Get
         End Property
         Public Overridable ReadOnly Property SlopeStyle As IAeccSurfaceSlopeStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceStyle.SlopeStyle")
+                Return Part("SlopeStyle", Function() New IAeccSurfaceSlopeStyle())
             End Get
         End Property
         Public Overridable ReadOnly Property TriangleStyle As IAeccSurfaceTriangleStyle
             Get
-                Throw New NotImplementedException("IAeccSurfaceStyle.TriangleStyle")
+                Return Part("TriangleStyle", Function() New IAeccSurfaceTriangleStyle With {.Style = Managed})
             End Get
         End Property
     End Class

@@ -9,9 +9,12 @@ Namespace Autodesk.AECC.Interop.UiLand
         Inherits AcadApplication
         Public Overridable ReadOnly Property Documents As IAeccDocuments
             Get
-                Throw New NotImplementedException("IAeccApplication.Documents")
+                Return New IAeccDocuments()
             End Get
         End Property
+        ''' <summary>Refreshes the display: the stand-in shows nothing, so there is nothing to do.</summary>
+        Public Overrides Sub Update()
+        End Sub
     End Class
 
     Public Class AeccApplication
@@ -134,11 +137,21 @@ Namespace Autodesk.AECC.Interop.UiLand
 
     Public Class AeccDocument
         Inherits IAeccDocument
+        ''' <summary>Closes the drawing (it leaves the open documents); the stand-in cannot save, so SaveChanges True throws.</summary>
+        Public Overrides Sub Close(Optional SaveChanges As Object = Nothing, Optional FileName As Object = Nothing)
+            If SaveChanges IsNot Nothing AndAlso CBool(SaveChanges) Then Throw New NotImplementedException("AeccDocument.Close with SaveChanges")
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.Close(Doc)
+        End Sub
     End Class
 
+    ''' <summary>The Civil documents of the open drawings, read from the document manager on each use.</summary>
     Public Class IAeccDocuments
         Implements IEnumerable
-        Friend ReadOnly Items As New List(Of AeccDocument)
+        Friend ReadOnly Property Items As List(Of AeccDocument)
+            Get
+                Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.Items.Select(Function(d) CType(d.AcadDocument, AeccDocument)).ToList()
+            End Get
+        End Property
         Public Overridable ReadOnly Property Count As Integer
             Get
                 Return Items.Count
@@ -150,7 +163,7 @@ Namespace Autodesk.AECC.Interop.UiLand
             End Get
         End Property
         Public Overridable Function Open(FullName As String, Optional [ReadOnly] As Object = Nothing, Optional Password As Object = Nothing) As AeccDocument
-            Throw New NotImplementedException("IAeccDocuments.Open")
+            Return CType(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.Open(FullName, [ReadOnly] IsNot Nothing AndAlso CBool([ReadOnly])).AcadDocument, AeccDocument)
         End Function
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Items.GetEnumerator()
