@@ -18,9 +18,17 @@ Public Class SurfaceTests
 
     Private Shared ReadOnly SamplePoints As Double() = {0, 0, 100, 10, 0, 110, 0, 10, 120, 10, 12, 130, 5, -5, -1000}
 
+    ''' <summary>
+    ''' Opens the empty drawing with the plug-in loaded. String settings found empty get their declared defaults
+    ''' again: under Mono a My.Settings.Save (made by other tests) leaves them empty, in the process and in user.config.
+    ''' </summary>
     Private Shared Function Start() As Document
         Dim doc = TestHost.OpenDrawing("surface.dwg.txt")
         TestHost.LoadPlugin()
+        Dim settings = TORTERIO.HMap.My.MySettings.Default
+        For Each p As Configuration.SettingsProperty In settings.Properties
+            If p.PropertyType Is GetType(String) AndAlso CStr(settings(p.Name)) = "" Then settings(p.Name) = CStr(p.DefaultValue)
+        Next
         Return doc
     End Function
 

@@ -95,12 +95,28 @@ Namespace StandIn
                     pApps.Add(app)
                     app.Initialize()
                 End If
+                If GetType(System.Configuration.ApplicationSettingsBase).IsAssignableFrom(t) Then KeepSettingsOnSave(t)
                 For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance)
                     For Each a As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
                         pCommands(a.GlobalName) = m
                     Next
                 Next
             Next
+        End Sub
+        ''' <summary>
+        ''' Under Mono, Save writes each setting still at its default value as an empty value, which the next load
+        ''' reads back. Setting each value to itself before saving makes Save write it.
+        ''' </summary>
+        Private Shared Sub KeepSettingsOnSave(t As Type)
+            Dim p As PropertyInfo = t.GetProperty("Default", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static)
+            Dim settings = TryCast(p?.GetValue(Nothing), System.Configuration.ApplicationSettingsBase)
+            If settings Is Nothing Then Return
+            AddHandler settings.SettingsSaving,
+                Sub(sender, e)
+                    For Each v As System.Configuration.SettingsPropertyValue In settings.PropertyValues.Cast(Of System.Configuration.SettingsPropertyValue)().ToList()
+                        settings(v.Name) = v.PropertyValue
+                    Next
+                End Sub
         End Sub
         Public Shared ReadOnly Property CommandNames As IEnumerable(Of String)
             Get
