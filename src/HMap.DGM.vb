@@ -663,12 +663,12 @@ Partial Public Class HMapDGM
                 Return My.Settings.HMapDGM_ContourADist
             End Get
             Set(ByVal value As Double)
-                ' The main distance is accepted only when it is strictly greater than GridBDist.
+                ' The main distance is accepted only when it is strictly greater than ContourBDist.
                 ' An equal value is rejected.
-                If value > GridBDist Then
+                If value > ContourBDist Then
                     My.Settings.HMapDGM_ContourADist = value
                 Else
-                    MsgBox("angegebener Abstand muss größer als Abstand Hauptschichtlinien sein")
+                    MsgBox("angegebener Abstand muss größer als Abstand Nebenschichtlinien sein")
                 End If
             End Set
         End Property

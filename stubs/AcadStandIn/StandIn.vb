@@ -161,6 +161,8 @@ Namespace StandIn
     '''                                            the band style's class (ProfileDataBandStyle, SectionDataBandStyle,
     '''                                            ...), its name and the gap; for a SectionLabelStyleSet the label
     '''                                            style's class (MajorOffsetLabelStyle), its name and the increment
+    '''   text | HEIGHT | CONTENTS                 a text component of the label style above: text height in drawing
+    '''                                            units and contents (the rest of the line, "|" included)
     ''' </summary>
     Public NotInheritable Class DrawingFile
         Public Shared Function Read(fileName As String) As Document
@@ -192,6 +194,13 @@ Namespace StandIn
                         Dim entries = If(style Is Nothing, Nothing, CivilStyleArgs.EntriesOf(style))
                         If entries Is Nothing Then Throw New InvalidDataException(fileName & ":" & lineNo & ": entry without a label or band style set")
                         entries.Add(New StyleSetEntry With {.Kind = f(1), .StyleName = f(2), .Value = Double.Parse(f(3), Globalization.CultureInfo.InvariantCulture)})
+                    Case "text"
+                        Dim label = If(style Is Nothing, Nothing, TryCast(style.AcadObject, Autodesk.AECC.Interop.Land.IAeccLabelStyle))
+                        If label Is Nothing Then Throw New InvalidDataException(fileName & ":" & lineNo & ": text without a label style")
+                        Dim text As New Autodesk.AECC.Interop.Land.IAeccLabelStyleTextComponent()
+                        text.pHeight.Value = Double.Parse(f(1), Globalization.CultureInfo.InvariantCulture)
+                        text.pContents.Value = line.Split({"|"c}, 3)(2).Trim()
+                        label.TextComponents.Items.Add(text)
                     Case Else
                         Throw New InvalidDataException(fileName & ":" & lineNo & ": unknown record " & f(0))
                 End Select

@@ -2,6 +2,7 @@
 ' Interfaces and coclass interfaces are classes in single-inheritance chains, so one object converts to each type
 ' the plug-in casts it to.
 Imports Autodesk.AutoCAD.Interop.Common
+Imports Autodesk.Civil.DatabaseServices.Styles
 
 Namespace Autodesk.AECC.Interop.Land
 
@@ -11,11 +12,13 @@ Namespace Autodesk.AECC.Interop.Land
 
     Public Class IAeccLabelStyle
         Inherits IAeccStyle
-        Public Overridable ReadOnly Property TextComponents As IAeccLabelStyleTextComponents
-            Get
-                Throw New NotImplementedException("IAeccLabelStyle.TextComponents")
-            End Get
-        End Property
+        Public Overridable ReadOnly Property TextComponents As New IAeccLabelStyleTextComponents()
+        Friend Overrides Sub CopyInto(target As StyleBase)
+            MyBase.CopyInto(target)
+            Dim texts = CType(target.AcadObject, IAeccLabelStyle).TextComponents.Items
+            texts.Clear()
+            texts.AddRange(TextComponents.Items.Select(Function(t) t.Copy()))
+        End Sub
     End Class
 
     Public Class IAeccLabelStyles

@@ -220,22 +220,33 @@ Namespace Autodesk.AECC.Interop.Land
         End Property
     End Class
 
+    ''' <summary>A text component of a label style: its contents, text height (drawing units) and border.</summary>
     Public Class IAeccLabelStyleTextComponent
+        Friend ReadOnly pContents As New AeccPropertyString()
+        Friend ReadOnly pHeight As New AeccPropertyDouble()
+        Friend ReadOnly pBorder As New IAeccLabelStyleBorderComponent()
         Public Overridable ReadOnly Property BorderStyle As IAeccLabelStyleBorderComponent
             Get
-                Throw New NotImplementedException("IAeccLabelStyleTextComponent.BorderStyle")
+                Return pBorder
             End Get
         End Property
         Public Overridable ReadOnly Property Contents As Object
             Get
-                Throw New NotImplementedException("IAeccLabelStyleTextComponent.Contents")
+                Return pContents
             End Get
         End Property
         Public Overridable ReadOnly Property Height As Object
             Get
-                Throw New NotImplementedException("IAeccLabelStyleTextComponent.Height")
+                Return pHeight
             End Get
         End Property
+        Friend Function Copy() As IAeccLabelStyleTextComponent
+            Dim c As New IAeccLabelStyleTextComponent()
+            c.pContents.Value = pContents.Value
+            c.pHeight.Value = pHeight.Value
+            c.pBorder.pGap.Value = pBorder.pGap.Value
+            Return c
+        End Function
     End Class
 
     Public Class IAeccLabelStyleTextComponents
@@ -257,54 +268,52 @@ Namespace Autodesk.AECC.Interop.Land
     End Class
 
     Public Class IAeccLabelStyleBorderComponent
+        Friend ReadOnly pGap As New AeccPropertyDouble()
         Public Overridable ReadOnly Property Gap As Object
             Get
-                Throw New NotImplementedException("IAeccLabelStyleBorderComponent.Gap")
+                Return pGap
             End Get
         End Property
     End Class
 
     Public Class IAeccLabelStyleComponentDefaults
-        Public Overridable ReadOnly Property TextHeight As AeccPropertyDouble
-            Get
-                Throw New NotImplementedException("IAeccLabelStyleComponentDefaults.TextHeight")
-            End Get
-        End Property
+        Public Overridable ReadOnly Property TextHeight As New AeccPropertyDouble() With {.Value = 0.0025}
     End Class
 
     Public Class IAeccLabelStyleDefaults
-        Public Overridable ReadOnly Property ComponentProperties As IAeccLabelStyleComponentDefaults
-            Get
-                Throw New NotImplementedException("IAeccLabelStyleDefaults.ComponentProperties")
-            End Get
-        End Property
+        Public Overridable ReadOnly Property ComponentProperties As New IAeccLabelStyleComponentDefaults()
     End Class
 
     Public Class IAeccSettingsDrawing
-        Public Overridable ReadOnly Property LabelStyleDefaults As IAeccLabelStyleDefaults
-            Get
-                Throw New NotImplementedException("IAeccSettingsDrawing.LabelStyleDefaults")
-            End Get
-        End Property
+        Friend Db As Autodesk.AutoCAD.DatabaseServices.Database
+        Public Overridable ReadOnly Property LabelStyleDefaults As New IAeccLabelStyleDefaults()
         Public Overridable ReadOnly Property UnitZoneSettings As IAeccSettingsUnitZone
             Get
-                Throw New NotImplementedException("IAeccSettingsDrawing.UnitZoneSettings")
+                Return New IAeccSettingsUnitZone With {.Db = Db}
             End Get
         End Property
     End Class
 
+    ''' <summary>The Civil settings of a drawing: one per drawing, kept while the drawing lives.</summary>
     Public Class IAeccSettingsRoot
+        Private Shared ReadOnly pByDrawing As New System.Runtime.CompilerServices.ConditionalWeakTable(Of Autodesk.AutoCAD.DatabaseServices.Database, IAeccSettingsRoot)
+        Private pDrawing As IAeccSettingsDrawing
+        Friend Shared Function [Of](db As Autodesk.AutoCAD.DatabaseServices.Database) As IAeccSettingsRoot
+            Return pByDrawing.GetValue(db, Function(d) New IAeccSettingsRoot With {.pDrawing = New IAeccSettingsDrawing With {.Db = d}})
+        End Function
         Public Overridable ReadOnly Property DrawingSettings As IAeccSettingsDrawing
             Get
-                Throw New NotImplementedException("IAeccSettingsRoot.DrawingSettings")
+                Return pDrawing
             End Get
         End Property
     End Class
 
     Public Class IAeccSettingsUnitZone
+        Friend Db As Autodesk.AutoCAD.DatabaseServices.Database
+        ''' <summary>The drawing scale follows the current annotation scale: 500 for "1:500".</summary>
         Public Overridable ReadOnly Property DrawingScale As Double
             Get
-                Throw New NotImplementedException("IAeccSettingsUnitZone.DrawingScale")
+                Return Db.Cannoscale.DrawingUnits / Db.Cannoscale.PaperUnits
             End Get
         End Property
     End Class
@@ -319,6 +328,10 @@ Namespace Autodesk.AECC.Interop.Land
 
     Public Class IAeccPropertyString
         Public Overridable Property Value As String = ""
+    End Class
+
+    Public Class AeccPropertyString
+        Inherits IAeccPropertyString
     End Class
 
 End Namespace

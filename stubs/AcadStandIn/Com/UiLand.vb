@@ -105,7 +105,7 @@ Namespace Autodesk.AECC.Interop.UiLand
         End Property
         Public Overridable ReadOnly Property Settings As IAeccSettingsRoot
             Get
-                Throw New NotImplementedException("IAeccDocument.Settings")
+                Return IAeccSettingsRoot.Of(Doc.Database)
             End Get
         End Property
         Public Overridable ReadOnly Property SheetStyles As IAeccSheetStyles
