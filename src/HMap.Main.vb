@@ -73,7 +73,7 @@ Partial Public Class HMapDGM
                         MPolyTemp = New TORTERIO.TORTERIOAcadConn.MPolygon_TORTERIO(ExtentsOutlineCurve, ExtentsIslandCurves)
                     End If
 
-                    DGMExplodeToFaces = DGMExplodeToFaces(TrAct, AcadDoc, Dgm, addToModelSpace, ExtentsMPoly, RaiseValue)
+                    DGMExplodeToFaces = DGMExplodeToFaces(TrAct, AcadDoc, Dgm, addToModelSpace, MPolyTemp, RaiseValue, 0.001)
 
                 Catch ex As System.Exception
                     TORTERIOTools.TORTERIOMessaging.MessageAdd("Flächen konnten aus Gelände nicht fehlerfrei abgeleitet werden", "TORTERIO.HMap.HMapDGM.DGMExplodeToFaces", ex, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)

@@ -18,33 +18,26 @@ Public Class SurfaceTests
 
     Private Shared ReadOnly SamplePoints As Double() = {0, 0, 100, 10, 0, 110, 0, 10, 120, 10, 12, 130, 5, -5, -1000}
 
-    ''' <summary>
-    ''' Opens the empty drawing with the plug-in loaded. String settings found empty get their declared defaults
-    ''' again: under Mono a My.Settings.Save (made by other tests) leaves them empty, in the process and in user.config.
-    ''' </summary>
-    Private Shared Function Start() As Document
+    ''' <summary>Opens the empty drawing with the plug-in loaded.</summary>
+    Friend Shared Function Start() As Document
         Dim doc = TestHost.OpenDrawing("surface.dwg.txt")
         TestHost.LoadPlugin()
-        Dim settings = TORTERIO.HMap.My.MySettings.Default
-        For Each p As Configuration.SettingsProperty In settings.Properties
-            If p.PropertyType Is GetType(String) AndAlso CStr(settings(p.Name)) = "" Then settings(p.Name) = CStr(p.DefaultValue)
-        Next
         Return doc
     End Function
 
-    Private Shared Function Txt(p As Point3d) As String
+    Friend Shared Function Txt(p As Point3d) As String
         Return String.Format(CultureInfo.InvariantCulture, "{0:0.###},{1:0.###},{2:0.###}", p.X, p.Y, p.Z)
     End Function
 
     ''' <summary>Each triangle as its sorted corners, the triangles sorted.</summary>
-    Private Shared Function Triangles(surf As IAeccTinSurface) As String()
+    Friend Shared Function Triangles(surf As IAeccTinSurface) As String()
         Dim d As Double() = surf.OutputTriangles
         Return Enumerable.Range(0, d.Length \ 9).Select(
             Function(t) String.Join(" ", Enumerable.Range(0, 3).Select(Function(k) Txt(New Point3d(d(9 * t + 3 * k), d(9 * t + 3 * k + 1), d(9 * t + 3 * k + 2)))).OrderBy(Function(s) s))).
             OrderBy(Function(s) s).ToArray()
     End Function
 
-    Private Shared Function Append(Of T As Entity)(doc As Document, ent As T) As T
+    Friend Shared Function Append(Of T As Entity)(doc As Document, ent As T) As T
         Using tr As Transaction = doc.TransactionManager.StartTransaction()
             TORTERIOAcTools.getModelSpace(tr, doc.Database, OpenMode.ForWrite).AppendEntity(ent)
             tr.AddNewlyCreatedDBObject(ent, True)

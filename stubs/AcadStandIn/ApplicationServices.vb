@@ -49,10 +49,24 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
         End Property
         Friend ReadOnly SentCommands As New List(Of String)
-        ''' <summary>Queues a command string; the stand-in prints it ("[sent] ...", a carriage return shown as \n) and keeps it.</summary>
+        ''' <summary>
+        ''' Queues a command string; the stand-in prints it ("[sent] ...", a carriage return shown as \n) and keeps it.
+        ''' For a (handent "H") expression it also prints the object it selects ("[selects] ..."): its class, handle
+        ''' and name, or that the drawing has no such object.
+        ''' </summary>
         Public Sub SendStringToExecute(command As String, activate As Boolean, wrapUpInactiveDoc As Boolean, echoCommand As Boolean)
             SentCommands.Add(command)
             StandIn.HostIO.WriteLine("[sent] " & command.Replace(vbCr, "\n"))
+            Dim m = System.Text.RegularExpressions.Regex.Match(command, "\(handent\s+""([0-9A-Fa-f]+)""\)")
+            If Not m.Success Then Return
+            Dim id As ObjectId
+            If Not pDatabase.TryGetObjectId(New Handle(Convert.ToInt64(m.Groups(1).Value, 16)), id) OrElse id.IsErased Then
+                StandIn.HostIO.WriteLine("[selects] nothing: no object with handle " & m.Groups(1).Value.ToUpperInvariant())
+                Return
+            End If
+            Dim com As Object = id.Obj.AcadObject
+            Dim name = com.GetType().GetProperties().FirstOrDefault(Function(p) p.Name = "Name" AndAlso p.GetIndexParameters().Length = 0)
+            StandIn.HostIO.WriteLine("[selects] " & id.ObjectClass.Name & " " & id.Handle.ToString() & If(name Is Nothing, "", " """ & CStr(name.GetValue(com)) & """"))
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
             pDisposed = True
@@ -75,7 +89,9 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
             Set(value As Document)
                 If value IsNot Nothing AndAlso Not Items.Contains(value) Then Items.Add(value)
+                Dim old As Document = pActive
                 pActive = value
+                If old IsNot Nothing AndAlso old IsNot value AndAlso old.ComDocument IsNot Nothing Then old.ComDocument.RaiseDeactivate()
             End Set
         End Property
         Public ReadOnly Property Count As Integer

@@ -426,7 +426,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return res
         End Function
 
-        ''' <summary>The offset curve at plan distance offsetDist (positive: to the right of the direction), corners mitred.</summary>
+        ''' <summary>
+        ''' The offset curve at plan distance offsetDist (positive: to the right of the direction), corners mitred. A
+        ''' closed curve of straight segments offset so far that a side turns back gives none.
+        ''' </summary>
         Public Function GetOffsetCurves(offsetDist As Double) As DBObjectCollection
             Dim v As List(Of Point3d) = Vertices()
             If v.Any(Function(p) Math.Abs(p.Z - v(0).Z) > 0.000001) Then Throw New Runtime.Exception("eNotApplicable")
@@ -466,6 +469,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                     bulges.Add(0)
                 End If
             Next
+            Dim m As Integer = pts.Count
+            If closed AndAlso m = s.Count AndAlso s.All(Function(g) Not g.IsArc) AndAlso
+               Enumerable.Range(0, m).Any(Function(k) (pts((k + 1) Mod m) - pts(k)).DotProduct(s(k).B - s(k).A) <= 0) Then Return res
             res.Add(Create(pts, bulges, closed).WithPropertiesOf(Me))
             Return res
         End Function

@@ -60,6 +60,9 @@ Namespace Autodesk.AutoCAD.Interop
         Inherits IAcadDocument
         Public Event BeginDocClose(ByRef Cancel As Boolean)
         Public Event Deactivate()
+        Friend Sub RaiseDeactivate()
+            RaiseEvent Deactivate()
+        End Sub
         Private pDatabase As Autodesk.AECC.Interop.Land.IAeccDatabase
         Public Overridable ReadOnly Property Database As AcadDatabase
             Get
