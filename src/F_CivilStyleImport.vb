@@ -44,6 +44,7 @@ Public Class F_CivilStyleImport
         ' Offset based upon the dialog size
         pntLocation = Point.Subtract(pntLocation, New Size(Me.Width / 2, Me.Height / 2))
         ' Set the location
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = pntLocation
     End Sub
 

@@ -72,6 +72,7 @@ Public Class F_ProfileCreate
         ' has its centre at (900,500). For a 570x356 form this gives (615,322).
         WinPoint = Point.Add(WinPoint, New Size(CInt(WinSize.Width / 2), CInt(WinSize.Height / 2)))
         WinPoint = Point.Subtract(WinPoint, New Size(CInt(Me.Width / 2), CInt(Me.Height / 2)))
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = WinPoint
     End Sub
 #Region "Vorbelegung Alignments und Profiles"

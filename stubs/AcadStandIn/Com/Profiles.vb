@@ -23,7 +23,7 @@ Namespace Autodesk.AECC.Interop.Land
     ''' <summary>A label object of a profile in the drawing (line or PVI labels).</summary>
     Public Class AeccProfileLabel
         Inherits AcadEntity
-        Private pProfile As IAeccProfile
+        Private ReadOnly pProfile As IAeccProfile
         Friend Sub New(profile As IAeccProfile)
             pProfile = profile
         End Sub
@@ -84,10 +84,11 @@ Namespace Autodesk.AECC.Interop.Land
         ''' <summary>True puts the profile's line and PVI labels into the drawing (once); False erases them.</summary>
         Public Overridable Property ShowLabels As Boolean
             Get
-                Return pLabels.Count > 0
+                Return pLabels.Any(Function(l) Not l.IsErased)
             End Get
             Set(value As Boolean)
-                If value AndAlso pLabels.Count = 0 Then
+                If value AndAlso Not ShowLabels Then
+                    pLabels.Clear()
                     For Each kind In {"Line", "PVI"}
                         pLabels.Add(StandIn.Civil.Register(DbObject.Database, New AeccProfileLabel(Me), "AeccDbVAlignment" & kind & "Labeling", "AECC_PROFILE_" & kind.ToUpperInvariant() & "_LABELING", Layer))
                     Next
