@@ -701,9 +701,11 @@ Module AcadVersionSpecific
 
                             ' This is the only Commit. It runs as soon as at least one stretch
                             ' point was read, even if every vertex was skipped or every PVI
-                            ' add failed. On every other path the Finally block disposes the
+                            ' add failed; the committed profile then becomes a row of the form's
+                            ' grid. On every other path the Finally block disposes the
                             ' transaction without committing, which aborts its changes.
                             TrAct.Commit()
+                            F_ProfileCreate.LstProfileItem.addToDatagrid(New F_ProfileCreate.LstProfileItem(NewPrf), ProfileCreateForm.DGV_Profiles)
                         End If
                     End If
                 End If

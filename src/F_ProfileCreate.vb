@@ -579,17 +579,9 @@ Public Class F_ProfileCreate
         End Try
     End Sub
     Private Sub CMD_CreateProfileFromPolyline_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_CreateProfileFromPolyline.Click
-        ' Creation from a polyline in the profile view is delegated; the profile it committed to the
-        ' axis is then added to this grid.
-        Dim AeccAlignment As IAeccAlignment = HMapDGMV2.HMapAlignment.getAlignmentByName(pAeccDoc, Me.COMB_AlignmentSelect.Text)
-        Dim ProfilesBefore As New List(Of Object)
-        If Not AeccAlignment Is Nothing Then ProfilesBefore.AddRange(AeccAlignment.Profiles.Cast(Of Object))
+        ' Creation from a polyline in the profile view is delegated entirely. The form is passed
+        ' along so new rows can reach this grid.
         AcadVersionSpecific.CreateProfileFromPolyline(pAcadDoc, pAeccDoc, Me)
-        If Not AeccAlignment Is Nothing Then
-            For Each NewProfile As IAeccProfile In AeccAlignment.Profiles
-                If Not ProfilesBefore.Contains(NewProfile) Then LstProfileItem.addToDatagrid(New LstProfileItem(NewProfile), Me.DGV_Profiles)
-            Next
-        End If
     End Sub
     Private Sub CMD_ProfileErase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_ProfileErase.Click
         LstProfileItem.removeFromDatagrid(Me.DGV_Profiles)
