@@ -189,24 +189,8 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The alignments of a site (erased ones left out).</summary>
     Public Class IAeccAlignments
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of IAeccAlignment)
+        Inherits StandIn.OwnedCollection(Of IAeccAlignment)
         Friend Site As IAeccSite
-        Private ReadOnly Property Live As List(Of IAeccAlignment)
-            Get
-                Return Items.Where(Function(a) Not a.IsErased).ToList()
-            End Get
-        End Property
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        Default Public Overridable ReadOnly Property Item(Index As Object) As IAeccAlignment
-            Get
-                Return Live(CInt(Index))
-            End Get
-        End Property
         ''' <summary>A new alignment without entities; the style and label style set are COM styles or style names.</summary>
         Public Overridable Function Add(Name As String, Layer As String, AlignmentStyle As Object, AlignmentLabelStyleSet As Object) As IAeccAlignment
             Return Create(Name, Layer, AlignmentStyle, AlignmentLabelStyleSet, New Autodesk.Civil.DatabaseServices.Alignment())
@@ -257,9 +241,6 @@ Namespace Autodesk.AECC.Interop.Land
             Next
             Items.Add(a)
             Return a
-        End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
         End Function
     End Class
 

@@ -114,6 +114,36 @@ Namespace StandIn
         End Function
     End Class
 
+    ''' <summary>A COM collection an owner object holds (an alignment's profiles, ...): erased items are left out.</summary>
+    Public Class OwnedCollection(Of T As AcadObject)
+        Implements IEnumerable
+        Friend ReadOnly Items As New List(Of T)
+        Friend ReadOnly Property Live As List(Of T)
+            Get
+                Return Items.Where(Function(x) Not x.IsErased).ToList()
+            End Get
+        End Property
+        Public Overridable ReadOnly Property Count As Integer
+            Get
+                Return Live.Count
+            End Get
+        End Property
+        ''' <summary>By 0-based index, or by name (any case; an unknown name throws).</summary>
+        Default Public Overridable ReadOnly Property Item(Index As Object) As T
+            Get
+                If TypeOf Index Is String Then
+                    Dim found As T = Live.FirstOrDefault(Function(x) String.Equals(CStr(CallByName(x, "Name", CallType.Get)), CStr(Index), StringComparison.OrdinalIgnoreCase))
+                    If found Is Nothing Then Throw New ArgumentException("No item named " & CStr(Index))
+                    Return found
+                End If
+                Return Live(CInt(Index))
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Live.GetEnumerator()
+        End Function
+    End Class
+
     ''' <summary>The drawing's styles of one managed style class.</summary>
     Public Class StyleCollection(Of T As Autodesk.AECC.Interop.Land.IAeccStyle)
         Inherits DbCollection(Of T)

@@ -340,14 +340,8 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The profile views of an alignment (erased ones left out).</summary>
     Public Class IAeccProfileViews
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of IAeccProfileView)
+        Inherits StandIn.OwnedCollection(Of IAeccProfileView)
         Friend Alignment As IAeccAlignment
-        Private ReadOnly Property Live As List(Of IAeccProfileView)
-            Get
-                Return Items.Where(Function(v) Not v.IsErased).ToList()
-            End Get
-        End Property
         ''' <summary>
         ''' A new view with its lower left corner at Location (an array of Doubles); style and band set are COM styles
         ''' or style names. A name another view of the drawing has (any case) throws.
@@ -371,19 +365,6 @@ Namespace Autodesk.AECC.Interop.Land
             Next
             Items.Add(view)
             Return view
-        End Function
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        Default Public Overridable ReadOnly Property Item(Index As Object) As IAeccProfileView
-            Get
-                Return Live(CInt(Index))
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
         End Function
     End Class
 

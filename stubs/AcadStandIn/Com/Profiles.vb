@@ -222,14 +222,8 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The profiles of an alignment (erased ones left out).</summary>
     Public Class IAeccProfiles
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of AeccProfile)
+        Inherits StandIn.OwnedCollection(Of AeccProfile)
         Friend Alignment As IAeccAlignment
-        Private ReadOnly Property Live As List(Of AeccProfile)
-            Get
-                Return Items.Where(Function(p) Not p.IsErased).ToList()
-            End Get
-        End Property
         Friend Sub CheckName(name As String, self As IAeccProfile)
             If String.IsNullOrWhiteSpace(name) OrElse Live.Any(Function(x) x IsNot self AndAlso String.Equals(x.Name, name, StringComparison.OrdinalIgnoreCase)) Then
                 Throw New System.Runtime.InteropServices.COMException("Profile name empty or in use: " & name)
@@ -285,22 +279,6 @@ Namespace Autodesk.AECC.Interop.Land
             Next
             Return p
         End Function
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        ''' <summary>By 0-based index or by name (any case; an unknown name throws).</summary>
-        Default Public Overridable ReadOnly Property Item(Index As Object) As AeccProfile
-            Get
-                If TypeOf Index Is String Then
-                    Dim found As AeccProfile = Live.Find(Function(x) String.Equals(x.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                    If found Is Nothing Then Throw New ArgumentException("IAeccProfiles: no item named " & CStr(Index))
-                    Return found
-                End If
-                Return Live(CInt(Index))
-            End Get
-        End Property
         ''' <summary>Erases the profile (by index or name) and its labels from the drawing.</summary>
         Public Overridable Sub Remove(Index As Object)
             Dim p As AeccProfile = Item(Index)
@@ -308,9 +286,6 @@ Namespace Autodesk.AECC.Interop.Land
             p.Delete()
             Items.Remove(p)
         End Sub
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
-        End Function
     End Class
 
     Public Class IAeccProfileStyle

@@ -252,14 +252,8 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The sample line groups of an alignment (erased ones left out).</summary>
     Public Class IAeccSampleLineGroups
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of IAeccSampleLineGroup)
+        Inherits StandIn.OwnedCollection(Of IAeccSampleLineGroup)
         Friend Alignment As IAeccAlignment
-        Private ReadOnly Property Live As List(Of IAeccSampleLineGroup)
-            Get
-                Return Items.Where(Function(g) Not g.IsErased).ToList()
-            End Get
-        End Property
         ''' <summary>
         ''' A new group of the alignment on the layer (made when missing); the styles are COM styles or style names. An
         ''' empty name or one another group of the alignment has (any case) throws.
@@ -277,19 +271,6 @@ Namespace Autodesk.AECC.Interop.Land
             StandIn.Civil.Register(db, g, "AeccDbSampleLineGroup", "AECC_SAMPLE_LINE_GROUP", Layer)
             Items.Add(g)
             Return g
-        End Function
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        Default Public Overridable ReadOnly Property Item(Index As Object) As IAeccSampleLineGroup
-            Get
-                Return Live(CInt(Index))
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
         End Function
     End Class
 
@@ -317,14 +298,8 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The sample lines of a group (erased ones left out).</summary>
     Public Class IAeccSampleLines
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of IAeccSampleLine)
+        Inherits StandIn.OwnedCollection(Of IAeccSampleLine)
         Friend Group As IAeccSampleLineGroup
-        Private ReadOnly Property Live As List(Of IAeccSampleLine)
-            Get
-                Return Items.Where(Function(s) Not s.IsErased).ToList()
-            End Get
-        End Property
         ''' <summary>
         ''' A sample line of the group through the vertices of the light-weight polyline (its COM object), in the group's
         ''' sample line style and on its layer; the polyline is erased when ErasePolyline. A polyline that does not cross
@@ -341,19 +316,6 @@ Namespace Autodesk.AECC.Interop.Land
             Items.Add(sl)
             If ErasePolyline Then pl.Erase()
             Return sl
-        End Function
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        Default Public Overridable ReadOnly Property Item(Index As Object) As IAeccSampleLine
-            Get
-                Return Live(CInt(Index))
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
         End Function
     End Class
 
@@ -526,26 +488,12 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The sections of a sample line, in the order of the surfaces sampled (erased ones left out).</summary>
     Public Class IAeccSections
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of AeccSection)
+        Inherits StandIn.OwnedCollection(Of AeccSection)
         Friend ReadOnly Property Live As List(Of AeccSection)
             Get
                 Return Items.Where(Function(s) Not s.IsErased).ToList()
             End Get
         End Property
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        Default Public Overridable ReadOnly Property Item(Index As Object) As AeccSection
-            Get
-                Return Live(CInt(Index))
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
-        End Function
     End Class
 
     Public Class IAeccSectionStyle
@@ -682,14 +630,8 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>The section views of a sample line (erased ones left out).</summary>
     Public Class IAeccSectionViews
-        Implements IEnumerable
-        Friend ReadOnly Items As New List(Of IAeccSectionView)
+        Inherits StandIn.OwnedCollection(Of IAeccSectionView)
         Friend SampleLine As IAeccSampleLine
-        Private ReadOnly Property Live As List(Of IAeccSectionView)
-            Get
-                Return Items.Where(Function(v) Not v.IsErased).ToList()
-            End Get
-        End Property
         ''' <summary>
         ''' A new view of the sample line's sections with its lower left corner at Location (an array of Doubles), on the
         ''' layer (made when missing); style and band set are COM styles or style names; its vertical scale is the
@@ -709,19 +651,6 @@ Namespace Autodesk.AECC.Interop.Land
             StandIn.Civil.Register(db, view, "AeccDbGraphCrossSection", "AECC_GRAPH_CROSS_SECTION", Layer)
             Items.Add(view)
             Return view
-        End Function
-        Public Overridable ReadOnly Property Count As Integer
-            Get
-                Return Live.Count
-            End Get
-        End Property
-        Default Public Overridable ReadOnly Property Item(Index As Object) As IAeccSectionView
-            Get
-                Return Live(CInt(Index))
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Live.GetEnumerator()
         End Function
     End Class
 
