@@ -173,14 +173,7 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>An alignment label style set: the station labels (Major/Minor, label style, increment) it gives an alignment.</summary>
     Public Class IAeccAlignmentLabelStyleSet
-        Inherits IAeccStyle
-        Friend ReadOnly Entries As New List(Of StyleSetEntry)
-        Friend Overrides Sub CopyInto(target As StyleBase)
-            MyBase.CopyInto(target)
-            Dim t = CType(target.AcadObject, IAeccAlignmentLabelStyleSet).Entries
-            t.Clear()
-            t.AddRange(Entries.Select(Function(e) e.Copy()))
-        End Sub
+        Inherits StandIn.StyleSet
     End Class
 
     Public Class IAeccAlignmentLabelStyleSets

@@ -144,6 +144,18 @@ Namespace StandIn
         End Function
     End Class
 
+    ''' <summary>A label or band style set: the entries it gives a new object, copied with the set.</summary>
+    Public Class StyleSet
+        Inherits Autodesk.AECC.Interop.Land.IAeccStyle
+        Friend ReadOnly Entries As New List(Of StyleSetEntry)
+        Friend Overrides Sub CopyInto(target As StyleBase)
+            MyBase.CopyInto(target)
+            Dim t = CType(target.AcadObject, StyleSet).Entries
+            t.Clear()
+            t.AddRange(Entries.Select(Function(e) e.Copy()))
+        End Sub
+    End Class
+
     ''' <summary>The drawing's styles of one managed style class.</summary>
     Public Class StyleCollection(Of T As Autodesk.AECC.Interop.Land.IAeccStyle)
         Inherits DbCollection(Of T)

@@ -324,14 +324,7 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>A profile view band style set: the bands (band style class, band style, gap) it gives a new view.</summary>
     Public Class IAeccProfileViewBandStyleSet
-        Inherits IAeccStyle
-        Friend ReadOnly Entries As New List(Of StyleSetEntry)
-        Friend Overrides Sub CopyInto(target As StyleBase)
-            MyBase.CopyInto(target)
-            Dim t = CType(target.AcadObject, IAeccProfileViewBandStyleSet).Entries
-            t.Clear()
-            t.AddRange(Entries.Select(Function(e) e.Copy()))
-        End Sub
+        Inherits StandIn.StyleSet
     End Class
 
     Public Class IAeccProfileViewBandStyleSets

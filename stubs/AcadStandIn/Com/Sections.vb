@@ -436,14 +436,7 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>A section label style set: the labels (label style class, label style, increment) it gives a section in a view.</summary>
     Public Class IAeccSectionLabelStyleSet
-        Inherits IAeccStyle
-        Friend ReadOnly Entries As New List(Of StyleSetEntry)
-        Friend Overrides Sub CopyInto(target As StyleBase)
-            MyBase.CopyInto(target)
-            Dim t = CType(target.AcadObject, IAeccSectionLabelStyleSet).Entries
-            t.Clear()
-            t.AddRange(Entries.Select(Function(e) e.Copy()))
-        End Sub
+        Inherits StandIn.StyleSet
     End Class
 
     Public Class IAeccSectionLabelStyleSets
@@ -614,14 +607,7 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>A section view band style set: the bands (band style class, band style, gap) it gives a new view.</summary>
     Public Class IAeccSectionViewBandStyleSet
-        Inherits IAeccStyle
-        Friend ReadOnly Entries As New List(Of StyleSetEntry)
-        Friend Overrides Sub CopyInto(target As StyleBase)
-            MyBase.CopyInto(target)
-            Dim t = CType(target.AcadObject, IAeccSectionViewBandStyleSet).Entries
-            t.Clear()
-            t.AddRange(Entries.Select(Function(e) e.Copy()))
-        End Sub
+        Inherits StandIn.StyleSet
     End Class
 
     Public Class IAeccSectionViewBandStyleSets
