@@ -156,6 +156,41 @@ Namespace StandIn
         End Sub
     End Class
 
+    ''' <summary>A profile or section view style: its axes' tick intervals and its graph settings, kept with the style.</summary>
+    Public Class ViewStyle
+        Inherits Autodesk.AECC.Interop.Land.IAeccStyle
+        Private ReadOnly pLeft As Autodesk.AECC.Interop.Land.IAeccAxisStyle
+        Private ReadOnly pBottom As Autodesk.AECC.Interop.Land.IAeccAxisStyle
+        Private ReadOnly pGraph As New Autodesk.AECC.Interop.Land.IAeccGraphStyle
+        Protected Sub New(leftMajor As Double, leftMinor As Double, bottomMajor As Double, bottomMinor As Double)
+            pLeft = New Autodesk.AECC.Interop.Land.IAeccAxisStyle(leftMajor, leftMinor)
+            pBottom = New Autodesk.AECC.Interop.Land.IAeccAxisStyle(bottomMajor, bottomMinor)
+        End Sub
+        Public Overridable ReadOnly Property BottomAxis As Autodesk.AECC.Interop.Land.IAeccAxisStyle
+            Get
+                Return pBottom
+            End Get
+        End Property
+        Public Overridable ReadOnly Property GraphStyle As Autodesk.AECC.Interop.Land.IAeccGraphStyle
+            Get
+                Return pGraph
+            End Get
+        End Property
+        Public Overridable ReadOnly Property LeftAxis As Autodesk.AECC.Interop.Land.IAeccAxisStyle
+            Get
+                Return pLeft
+            End Get
+        End Property
+        Friend Overrides Sub CopyInto(target As StyleBase)
+            MyBase.CopyInto(target)
+            Dim t = CType(target.AcadObject, ViewStyle)
+            pLeft.CopyInto(t.pLeft)
+            pBottom.CopyInto(t.pBottom)
+            t.pGraph.Direction = pGraph.Direction
+            t.pGraph.VerticalExaggeration = pGraph.VerticalExaggeration
+        End Sub
+    End Class
+
     ''' <summary>The drawing's styles of one managed style class.</summary>
     Public Class StyleCollection(Of T As Autodesk.AECC.Interop.Land.IAeccStyle)
         Inherits DbCollection(Of T)

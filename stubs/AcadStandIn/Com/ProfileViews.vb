@@ -363,32 +363,9 @@ Namespace Autodesk.AECC.Interop.Land
 
     ''' <summary>A profile view style: its axes' tick intervals and its graph settings, kept with the style.</summary>
     Public Class IAeccProfileViewStyle
-        Inherits IAeccStyle
-        Private ReadOnly pLeft As New IAeccAxisStyle(10, 1)
-        Private ReadOnly pBottom As New IAeccAxisStyle(100, 10)
-        Private ReadOnly pGraph As New IAeccGraphStyle
-        Public Overridable ReadOnly Property BottomAxis As IAeccAxisStyle
-            Get
-                Return pBottom
-            End Get
-        End Property
-        Public Overridable ReadOnly Property GraphStyle As IAeccGraphStyle
-            Get
-                Return pGraph
-            End Get
-        End Property
-        Public Overridable ReadOnly Property LeftAxis As IAeccAxisStyle
-            Get
-                Return pLeft
-            End Get
-        End Property
-        Friend Overrides Sub CopyInto(target As StyleBase)
-            MyBase.CopyInto(target)
-            Dim t = CType(target.AcadObject, IAeccProfileViewStyle)
-            pLeft.CopyInto(t.pLeft)
-            pBottom.CopyInto(t.pBottom)
-            t.pGraph.Direction = pGraph.Direction
-            t.pGraph.VerticalExaggeration = pGraph.VerticalExaggeration
+        Inherits StandIn.ViewStyle
+        Public Sub New()
+            MyBase.New(10, 1, 100, 10)
         End Sub
     End Class
 
