@@ -344,11 +344,10 @@ Partial Public Class HMapDGM
             Dim retval() As Double = Nothing
             Dim curEdges As myEdge
             For Each curEdges In pEdges
-                ' X and Y are each tested against either end of Edge on their own, within
-                ' pPointEqualTolerance, and Z is not compared. A corner whose X matches one end
-                ' and whose Y matches the other still counts as on the edge.
-                If (Math.Abs(Edge.pPntStart(0) - curEdges.pPntStart(0)) <= pPointEqualTolerance OrElse Math.Abs(Edge.pPntEnd(0) - curEdges.pPntStart(0)) <= pPointEqualTolerance) AndAlso _
-                   (Math.Abs(Edge.pPntStart(1) - curEdges.pPntStart(1)) <= pPointEqualTolerance OrElse Math.Abs(Edge.pPntEnd(1) - curEdges.pPntStart(1)) <= pPointEqualTolerance) Then
+                ' A corner is on Edge when X and Y both match the same end of Edge, within
+                ' pPointEqualTolerance; Z is not compared.
+                If (Math.Abs(Edge.pPntStart(0) - curEdges.pPntStart(0)) <= pPointEqualTolerance AndAlso Math.Abs(Edge.pPntStart(1) - curEdges.pPntStart(1)) <= pPointEqualTolerance) OrElse _
+                   (Math.Abs(Edge.pPntEnd(0) - curEdges.pPntStart(0)) <= pPointEqualTolerance AndAlso Math.Abs(Edge.pPntEnd(1) - curEdges.pPntStart(1)) <= pPointEqualTolerance) Then
                     ' nicht diese Kante ok
                 Else
                     retval = curEdges.pPntStart

@@ -436,10 +436,6 @@ raus2:
                                                 End Select
                                             End If
                                         End If
-                                        ' Once an edge holds two faces, the scan of this
-                                        ' breakline's edges ends for the current triangle
-                                        ' edge.
-                                        If pEBrk.pFaceCounter = 2 Then Exit For
                                     Next
                                 Next
                             Next

@@ -257,6 +257,29 @@ Public Class SurfaceEditTests
         Assert.Equal({"HMapBreakLines3D0", "HMapContourBreakLines3D0"}, Descriptions(surf))
     End Sub
 
+    ''' <summary>
+    ''' Issue 15. P(0,0,100) R(10,0,90) Q(10,10,100) S(-1,12,100) give the triangles PRQ and PQS; the contour line
+    ''' P->Q->S runs along the diagonal PQ (R shares X with Q and Y with P, and is still the corner off PQ) and
+    ''' then along the outline QS. PQ moves 0.05 toward R (z 100 - 0.05/sqrt 2 = 99.965) and toward S; QS moves
+    ''' toward P only (z 100): three lines in either direction.
+    ''' </summary>
+    <Fact>
+    Public Sub ContourBreaksFollowEverySegmentAndTheDiagonal()
+        Dim doc = SurfaceTests.Start()
+        Dim surf = Surface(doc, "DGM1", {0, 0, 100, 10, 0, 90, 10, 10, 100, -1, 12, 100})
+        Dim temp As String = Settings.HMapDGM_BreakLineContourBreakLayer & "_TEMP"
+        For Each pts As Point3d() In {({New Point3d(0, 0, 100), New Point3d(10, 10, 100), New Point3d(-1, 12, 100)}), ({New Point3d(-1, 12, 100), New Point3d(10, 10, 100), New Point3d(0, 0, 100)})}
+            Dim brk = SurfaceTests.Append(doc, New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection(pts), False) With {.Layer = Settings.HMapDGM_BreakLineContourBreakLayer})
+            Using tr As Transaction = doc.TransactionManager.StartTransaction()
+                Assert.Contains("Contour Bruchkanten: 3 hinzugefügt", Printed(Sub() Assert.True(HMapDGM.setDGMContourBreaks(tr, doc, HMapDGM.getDgmIDByName(tr, doc, "DGM1")))))
+                tr.Commit()
+            End Using
+            Assert.Equal({"-0.004,0.05,100 9.951,10.009,100", "0.035,0,99.965 10,9.965,99.965", "-0.996,11.95,100 9.965,9.965,100"},
+                         Selected(doc, "LINE", temp).Cast(Of Line)().Where(Function(l) Not l.IsErased).Select(Function(l) String.Join(" ", {SurfaceTests.Txt(l.StartPoint), SurfaceTests.Txt(l.EndPoint)}.OrderBy(Function(x) x))).OrderBy(Function(x) x).ToArray())
+            brk.Erase()
+        Next
+    End Sub
+
     <Fact>
     Public Sub ContourLabellingIsSentWithTheSurfaceSelectedByHandleWhenThereAreSeveral()
         Dim doc = SurfaceTests.Start()
