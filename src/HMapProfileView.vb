@@ -361,8 +361,8 @@ Partial Public Class HMapDGMV2
                                 ' Profiles are fetched by name, so every entry in
                                 ' ProfileNamesSorted must name a profile of this alignment.
                                 Dim pf As AeccProfile = Alignment.Profiles.Item(Prof)
-                                ' Add places the new band after the last existing band.
-                                Dim ProfBand As IAeccProfileViewBandSetItem = ProfileViewBandset.Add(bst, Alignment, pf, pf)
+                                ' Insert places the new band at its slot iIns.
+                                Dim ProfBand As IAeccProfileViewBandSetItem = ProfileViewBandset.Insert(iIns, bst, Alignment, pf, pf)
 
                                 ' A failing gap assignment is ignored and the band keeps its
                                 ' default gap.

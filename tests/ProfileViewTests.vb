@@ -57,11 +57,11 @@ Public Class ProfileViewTests
         HMapDGMV2.HMapProfileView.updateProfileViews(a, {"Plan"})
         Assert.Equal({"Plan/Standard/2", "-/Standard/5"}, Bands(v))
         HMapDGMV2.HMapProfileView.updateProfileViews(a, {"Plan", "Gelaende"})
-        Assert.Equal({"Plan/Standard/2", "-/Standard/5", "Gelaende/Hoehenplan/5"}, Bands(v))
+        Assert.Equal({"Plan/Standard/2", "Gelaende/Hoehenplan/5", "-/Standard/5"}, Bands(v))
 
         Dim daten = CType(CType(doc.AcadDocument, IAeccDocument).ProfileViewBandStyles.ProfileDataBandStyles.Item("Daten"), IAeccBandProfileDataStyle)
         Assert.True(HMapDGMV2.HMapProfileView.updateProfileViews(a.Profiles.Item("Plan"), daten))
-        Assert.Equal({"Plan/Daten/2", "-/Standard/5", "Gelaende/Hoehenplan/5"}, Bands(v))
+        Assert.Equal({"Plan/Daten/2", "Gelaende/Hoehenplan/5", "-/Standard/5"}, Bands(v))
     End Sub
 
     <Fact>
