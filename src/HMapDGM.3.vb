@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Acds = Autodesk.AutoCAD
-Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput

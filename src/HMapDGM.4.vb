@@ -1,7 +1,6 @@
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOAcadConn
 Imports Autodesk.AutoCAD
-Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 

@@ -4,7 +4,6 @@ Option Explicit On
 Imports System.ComponentModel
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.Runtime
 
 Partial Public Class HMapDGMV2
  Partial Public Class HMapProfileView

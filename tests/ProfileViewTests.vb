@@ -115,6 +115,23 @@ Public Class ProfileViewTests
         Assert.Equal({50.0, 102.0}, {sta, elev})
     End Sub
 
+    ''' <summary>Issue 17: the host's COMException for a name in use ends in the plug-in's own Catch and message (the save returns True whatever happens).</summary>
+    <Fact>
+    Public Sub RefusesToSaveAViewUnderTheNameOfAnotherView()
+        Dim doc As Document = Nothing
+        Dim a = AlignmentWithProfiles(doc)
+        Dim v = CreateView(doc, a.Handle, "500,0")
+        Dim other = CreateView(doc, a.Handle, "500,-100").Name
+        Dim id = TORTERIOAcTools.getObjectIDByHandle(doc.Database, v.Handle)
+        Dim before = TORTERIOMessaging.MessagesLastID()
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Assert.True(AcadVersionSpecific.saveHMapObjCacheData_HMapProfileView(tr, doc, id, other, 100, 105, 1, 10, 1, 100, 10, "Hoehenplan", "Standard", "", True))
+        End Using
+        TORTERIOMessaging.MessagesShow(before)
+        Assert.Contains("Fehler bei Sichern der ProfileView/Höhenplan-Eigenschaften", Dialogs.CloseMessages())
+        Assert.Equal("LSV_AC000000", v.Name)
+    End Sub
+
     <Fact>
     Public Sub GivesNothingForACancelledPickOrNoInsertionPoint()
         Dim doc As Document = Nothing

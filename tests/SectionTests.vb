@@ -145,8 +145,7 @@ Public Class SectionTests
         Assert.Null(HMapDGMV2.HMapSampleLine.selectSampleLine(aeccDoc))
         TORTERIOMessaging.MessagesShow(before)
         Dim text = Dialogs.CloseMessages()
-        ' The COMException passes the plug-in's Catch of Autodesk.AutoCAD.Runtime.Exception (HMapDGMV2.4.vb) to the outer one.
-        For Each m In {"Keine Achse/Alignment ausgewählt", "Keine Polylinie ausgewählt", "Unbekannter Fehler bei Profilerstellung", "The sample line does not cross its alignment", "Keine Einfuegepunkt ausgewählt"}
+        For Each m In {"Keine Achse/Alignment ausgewählt", "Keine Polylinie ausgewählt", "Fehler bei Querprofillinie-Erstellung (resultierend aus Fehlern in Teilmodulen)", "The sample line does not cross its alignment", "Fehler bei Querprofillinienerstellung", "Keine Einfuegepunkt ausgewählt"}
             Assert.Contains(m, text)
         Next
     End Sub
