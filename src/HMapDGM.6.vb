@@ -344,6 +344,7 @@ Partial Public Class HMapDGM
             For Each tin As AECC.Land.IAeccSurface In pAeccDoc.Surfaces
                 tin.Update()
             Next
+            pRetVal = True
 
         Catch ex As Exception
             TORTERIOMessaging.MessageAdd("LandUI oder Geländeobjekt kann nicht initialisiert werden", "TORTERIO.HMap.HMapDGM.updateDgmAll", ex)

@@ -129,6 +129,16 @@ Public Class SurfaceSettingsTests
         End Using
     End Sub
 
+    ''' <summary>Issue 18: surface.dwg.txt has no contour label style, so prefix and suffix are empty and the decimal places 0.</summary>
+    <Fact>
+    Public Sub ReadsTheDisplayValuesWithoutAContourLabelStyle()
+        Dim doc = SurfaceTests.Start()
+        Dim surf As IAeccTinSurface = HMapDGM.DGMGetCreate(doc, "DGM1", "", True)
+        Dim v As New Values()
+        Assert.True(v.Read(doc.Database.GetObjectId(False, New Handle(Convert.ToInt64(surf.Handle, 16)), 0)))
+        Assert.Equal("True True True True True True False | 10 1 10 10 3 2.5 -999 | [][] 0", v.ToString())
+    End Sub
+
     <Fact>
     Public Sub SetsTheDrawingScaleAndTheMatchingAnnotationScale()
         Dim doc = Start()

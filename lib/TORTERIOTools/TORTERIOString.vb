@@ -25,10 +25,10 @@ Namespace TORTERIO.TORTERIOTools
         End Function
 
         ''' <summary>The Index-th (0-based) text enclosed by StartDelim and EndDelim, with the delimiters when
-        ''' IncludeDelimiters; "" when there is none.</summary>
+        ''' IncludeDelimiters; Nothing when there is none (an Integer takes it as 0).</summary>
         Public Shared Function TORTERIO_StringPart2(Text As String, Index As Integer, StartDelim As String, EndDelim As String,
                                                     IncludeDelimiters As Boolean) As String
-            If String.IsNullOrEmpty(Text) OrElse String.IsNullOrEmpty(StartDelim) OrElse String.IsNullOrEmpty(EndDelim) Then Return ""
+            If String.IsNullOrEmpty(Text) OrElse String.IsNullOrEmpty(StartDelim) OrElse String.IsNullOrEmpty(EndDelim) Then Return Nothing
             Dim found As New List(Of String)
             Dim s As Integer = Text.IndexOf(StartDelim, StringComparison.Ordinal)
             Do While s >= 0
@@ -39,7 +39,7 @@ Namespace TORTERIO.TORTERIOTools
                 s = Text.IndexOf(StartDelim, e + EndDelim.Length, StringComparison.Ordinal)
             Loop
             If Index < 0 Then Index += found.Count
-            If Index < 0 OrElse Index >= found.Count Then Return ""
+            If Index < 0 OrElse Index >= found.Count Then Return Nothing
             Return found(Index)
         End Function
 
