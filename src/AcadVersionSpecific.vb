@@ -607,7 +607,7 @@ Module AcadVersionSpecific
                     End If
 
                 Catch ex As System.Exception
-
+                    ContinueAction = False
                 Finally
                     ' The form is shown again on every path through the selection. The error
                     ' message below appears only when ContinueAction ended up False.

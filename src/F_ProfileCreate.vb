@@ -254,6 +254,8 @@ Public Class F_ProfileCreate
             End If
         Catch ex As System.Exception
             TORTERIOMessaging.MessageAdd("Unbekannter Fehler bei Profilerstellung aus Punkten", "TORTERIO.HMap.F_ProfileCreate.CMD_PointsSelect_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+            ' The form may have been hidden for the prompts.
+            Me.Visible = True
         Finally
             ' Disposing without Commit aborts the transaction. This handler only opens objects for
             ' read.
@@ -331,7 +333,7 @@ Public Class F_ProfileCreate
                         RetVal = False
                     End If
                 Catch ex As System.Exception
-
+                    RetVal = False
                 Finally
                     Me.Visible = True
 
@@ -535,7 +537,7 @@ Public Class F_ProfileCreate
                                     Debug.Print("da haengt ein ende in der luft")
                                 End If
                             End If
-                            tmpDgmCurve.Dispose()
+                            If Not tmpDgmCurve Is Nothing Then tmpDgmCurve.Dispose()
                             tmpDgmCurve = Nothing
                         Next
                         ' The SortedList keys deliver the station/height pairs in ascending
@@ -869,14 +871,19 @@ Public Class F_ProfileCreate
         Friend Sub New(ByRef Profile As Autodesk.AECC.Interop.Land.IAeccProfile)
             pProfile = Profile
             pProfileName = pProfile.Name
-            pProfileStyleName = pProfile.StyleName
+            ' A style or surface that cannot be read leaves its column empty; the profile is still
+            ' listed, so CMD_OK_Click keeps it.
+            Try
+                pProfileStyleName = pProfile.StyleName
 
-            ' Only surface profiles get a surface name. Other existing profiles show an empty Dgm
-            ' column.
-            If Not pProfile.Surface Is Nothing Then
-                pSurfaceName = CType(pProfile.Surface, Autodesk.AECC.Interop.Land.IAeccSurface).Name
-            ElseIf Not pProfile.Entities Is Nothing AndAlso pProfile.Entities.Count > 0 Then
-            End If
+                ' Only surface profiles get a surface name. Other existing profiles show an empty Dgm
+                ' column.
+                If Not pProfile.Surface Is Nothing Then
+                    pSurfaceName = CType(pProfile.Surface, Autodesk.AECC.Interop.Land.IAeccSurface).Name
+                ElseIf Not pProfile.Entities Is Nothing AndAlso pProfile.Entities.Count > 0 Then
+                End If
+            Catch ex As System.Exception
+            End Try
         End Sub
         Friend Sub New(ByVal SurfaceName As String, ByVal ProfileStyleName As String)
             pSurfaceName = SurfaceName

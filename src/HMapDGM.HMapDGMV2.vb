@@ -95,10 +95,10 @@ Partial Public Class HMapDGMV2
             ' Replace removes every occurrence of AutoNumberSuffix, not only the trailing one, to
             ' form the base name.
             Dim nameBase As String = SamplelineName.Replace(AutoNumberSuffix, "")
-            ' num starts at -1 so that with no sample lines at all the first number is 0. The new
-            ' number is num + 1, zero-padded to as many digits as AutoNumberSuffix has "X"
-            ' characters. If the suffix holds three X, base "QP" with highest existing number 12
-            ' gives "QP013", and with no sample lines it gives "QP000".
+            ' num starts at -1 so that with no sample line named after the base the first number
+            ' is 0. The new number is num + 1, zero-padded to as many digits as AutoNumberSuffix has
+            ' "X" characters. If the suffix holds three X, base "QP" with highest existing number 12
+            ' gives "QP013", and with no such sample line it gives "QP000".
             Dim num As Integer = -1
 
             ' Walks sites, their alignments, sample line groups and sample lines, so the number is
@@ -119,16 +119,19 @@ Partial Public Class HMapDGMV2
                             Dim sampleLine As Autodesk.AECC.Interop.Land.IAeccSampleLine =
                               sampleLineGroup.SampleLines.Item(sl)
 
-                            ' eventuell numerischen Anteil bestimmen
-                            Dim tmpNum As String = Mid(sampleLine.Name, nameBase.Length + 1)
-                            ' Val reads only leading digits and gives 0 for text without them, so
-                            ' every existing sample line counts as at least 0. A number too large
-                            ' for Integer makes CInt throw, and the input name is then returned
-                            ' with the suffix still in it.
-                            Dim iNum As Integer = CInt(Val(tmpNum))
+                            ' Only names that start with the base (any case) count.
+                            If sampleLine.Name.ToUpper.StartsWith(nameBase.ToUpper) Then
+                              ' eventuell numerischen Anteil bestimmen
+                              Dim tmpNum As String = Mid(sampleLine.Name, nameBase.Length + 1)
+                              ' Val reads only leading digits and gives 0 for text without them, so
+                              ' every such sample line counts as at least 0. A number too large
+                              ' for Integer makes CInt throw, and the input name is then returned
+                              ' with the suffix still in it.
+                              Dim iNum As Integer = CInt(Val(tmpNum))
 
-                            If iNum > num Then
-                              num = iNum
+                              If iNum > num Then
+                                num = iNum
+                              End If
                             End If
 
                           Next sl

@@ -185,6 +185,7 @@ Partial Public Class HMapDGMV2
                                     ' call below is skipped.
                                     Dim NewAeccLabelStyle As Autodesk.AECC.Interop.Land.IAeccLabelStyle = AeccDoc.SectionLabelStyles.MajorOffsetLabelStyles(SectionLineLabelStyleName)
                                     SectionLineLabelGroups.Item(0).LabelStyle = NewAeccLabelStyle
+                                    UpdateObj = True
                                 End If
 
                                 If SectionLineLabelGroups.Count > 1 Then
@@ -194,8 +195,7 @@ Partial Public Class HMapDGMV2
                         End If
                     Next
 
-                    ' Update runs only when the name or style changed; a label style change alone
-                    ' does not set UpdateObj.
+                    ' Update runs only when the name, the style or a label style changed.
                     If UpdateObj Then
                         SectionLine.Update()
                     End If
@@ -272,7 +272,7 @@ Partial Public Class HMapDGMV2
 
                 'Ausführen
                 If retB Then
-                    Dim nextSectionViewName As String = getSectionViewNameNext(AeccDoc.Sites, SampleLine.Name)
+                    Dim nextSectionViewName As String = getSectionViewNameNext(AeccDoc.Sites, SectionViewName)
 
                     ' The insertion point's Z is always replaced by 0. The view goes on the layer
                     ' named in the settings.
@@ -475,10 +475,9 @@ Partial Public Class HMapDGMV2
                         ' one, and the rest is used as the prefix.
                         Dim SectionViewSearch As String = SectionViewName.Replace(AutoNumberSuffix, "")
 
-                        ' This starts at -1 so that the first number is 0 when no sample line is
-                        ' read. Once any sample line is read, the value is at least 0, so the next
-                        ' number is at least 1.
-                        Dim SampleLineNamesLast As Integer = -1
+                        ' This starts at -1 so that the first number is 0 when no section view
+                        ' name starts with the prefix.
+                        Dim SectionViewNamesLast As Integer = -1
                         If Sites.Count > 0 Then
                             For SiteCnt As Integer = 0 To Sites.Count - 1
                                 Dim Site As IAeccSite = Sites.Item(SiteCnt)
@@ -495,22 +494,26 @@ Partial Public Class HMapDGMV2
                                                     For SampleLineCnt As Integer = 0 To SampleLineGroup.SampleLines.Count - 1
                                                         Dim SampleLine As IAeccSampleLine = SampleLineGroup.SampleLines.Item(SampleLineCnt)
 
-                                                        ' Every sample line in every site is examined,
-                                                        ' whether or not its name starts with the prefix:
-                                                        ' the characters after the prefix length are read as
-                                                        ' a number. With prefix "QP" (length 2), "QP012"
-                                                        ' gives "012", which Val reads as 12. A name no
-                                                        ' longer than the prefix gives "", which Val reads
-                                                        ' as 0.
-                                                        Dim SampleLineNameSuffix As String = Mid(SampleLine.Name, SectionViewSearch.Length + 1)
-                                                        ' Val reads only the leading numeric part and gives
-                                                        ' 0 when there is none. A value too large for an
-                                                        ' Integer makes CInt throw; the Catch then logs it
-                                                        ' and the name is returned unchanged.
-                                                        Dim SampleLineNumber As Integer = CInt(Val(SampleLineNameSuffix))
-                                                        If (SampleLineNumber > SampleLineNamesLast) Then
-                                                            SampleLineNamesLast = SampleLineNumber
-                                                        End If
+                                                        For SectionViewCnt As Integer = 0 To SampleLine.SectionViews.Count - 1
+                                                            Dim SectionViewNameOld As String = SampleLine.SectionViews.Item(SectionViewCnt).Name
+                                                            ' Only the section views whose names start with
+                                                            ' the prefix (any case) count: the characters after
+                                                            ' the prefix length are read as a number. With
+                                                            ' prefix "QP000", "QP000012" gives "012", which Val
+                                                            ' reads as 12. A name no longer than the prefix
+                                                            ' gives "", which Val reads as 0.
+                                                            If SectionViewNameOld.ToUpper.StartsWith(SectionViewSearch.ToUpper) Then
+                                                                Dim SectionViewNameSuffix As String = Mid(SectionViewNameOld, SectionViewSearch.Length + 1)
+                                                                ' Val reads only the leading numeric part and gives
+                                                                ' 0 when there is none. A value too large for an
+                                                                ' Integer makes CInt throw; the Catch then logs it
+                                                                ' and the name is returned unchanged.
+                                                                Dim SectionViewNumber As Integer = CInt(Val(SectionViewNameSuffix))
+                                                                If (SectionViewNumber > SectionViewNamesLast) Then
+                                                                    SectionViewNamesLast = SectionViewNumber
+                                                                End If
+                                                            End If
+                                                        Next
                                                     Next
                                                 End If
                                             Next
@@ -523,7 +526,7 @@ Partial Public Class HMapDGMV2
                         ' AutoNumberSuffix and "X". With 3 zeros and a highest number of 12, the
                         ' result is the prefix plus "013". Wider numbers are not cut, so 1234
                         ' stays "1234".
-                        ret = SectionViewSearch & Format(SampleLineNamesLast + 1, Space(TORTERIOString.TORTERIO_CharCount(AutoNumberSuffix, "X")).Replace(" ", "0")) 'Liefert das nächste SampleLine-Kürzel
+                        ret = SectionViewSearch & Format(SectionViewNamesLast + 1, Space(TORTERIOString.TORTERIO_CharCount(AutoNumberSuffix, "X")).Replace(" ", "0")) 'Liefert das nächste SectionView-Kürzel
                     Catch ex As System.Exception
                         TORTERIOMessaging.MessageAdd("Fehler bei SectionView/Querprofilplannamensermittlung", "TORTERIO.HMap.HMapDGMV2.HMapSectionView.getSectionViewNameNext", ex, TORTERIOMessaging.MsgTypes.Fehler)
                     End Try

@@ -93,6 +93,7 @@ Partial Public Class HMapDGMV2
                     TORTERIOMessaging.MessageAdd("Fehler bei Einlesen der SectionView/Querprofilplan-Eigenschaften (Main)", _
                                          "TORTERIO.HMap.HMapDGMV2.HMapSectionView.getHMapObjCacheData", _
                                          Nothing, TORTERIOMessaging.MsgTypes.MsgError)
+                    RetVal = False
                 End If
 
             Catch ex As Exception
@@ -100,6 +101,7 @@ Partial Public Class HMapDGMV2
                                      "TORTERIO.HMap.HMapDGMV2.HMapSectionView.getHMapObjCacheData", _
                                      ex, _
                                      TORTERIOMessaging.MsgTypes.MsgErrorCritical)
+                RetVal = False
             End Try
 
             Return RetVal
@@ -219,6 +221,7 @@ Partial Public Class HMapDGMV2
                                          "TORTERIO.HMap.HMapDGMV2.HMapSectionView.saveHMapObjCacheData", _
                                          , _
                                          TORTERIOMessaging.MsgTypes.MsgErrorCritical)
+                    RetVal = False
 
                 End If
 
@@ -227,6 +230,7 @@ Partial Public Class HMapDGMV2
                                      "TORTERIO.HMap.HMapDGMV2.HMapSectionView.saveHMapObjCacheData", _
                                      ex, _
                                      TORTERIOMessaging.MsgTypes.MsgErrorCritical)
+                RetVal = False
             End Try
 
             Return RetVal

@@ -114,7 +114,7 @@ Partial Public Class HMapDGMV2
                 If SiteName.EndsWith(AutoNumberSuffix) Then
                     Try
                         'Ermittlung des ersten Namensteiles
-                        Dim FirstSiteName As String = SiteName.Replace(AutoNumberSuffix, "").ToUpper
+                        Dim FirstSiteName As String = SiteName.Replace(AutoNumberSuffix, "")
 
                         'Vorhandene Gebiete durchlaufen
                         Dim NbrAct As Integer = -1
@@ -124,7 +124,7 @@ Partial Public Class HMapDGMV2
                         ' which is 7. "SiteX5" gives 0.
                         If Sites.Count > 0 Then
                             For i = 0 To Sites.Count - 1
-                                If Sites.Item(i).Name.ToUpper.StartsWith(FirstSiteName) Then
+                                If Sites.Item(i).Name.ToUpper.StartsWith(FirstSiteName.ToUpper) Then
                                     Dim TrimmedAlignmentName As String = Mid(Sites.Item(i).Name, FirstSiteName.Length + 1)
                                     Dim AlignmentNumber As Integer = Val(TrimmedAlignmentName)
                                     If AlignmentNumber > NbrAct Then NbrAct = AlignmentNumber

@@ -233,7 +233,13 @@ Partial Public Class HMapDGMV2
                             Dim descriptorCollection As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(Band)
                             Dim PropertyParent As System.ComponentModel.PropertyDescriptor = descriptorCollection("BandStyle")
                             Dim BandStyle As IAeccBandStyle = TryCast(PropertyParent.GetValue(Band), IAeccBandStyle)
-                            If BandStyle IsNot Nothing AndAlso Band.BandStyle.Type = AeccBandStyleType.aeccBandProfileDataStyle AndAlso Band.Profile1.Name = Profile.Name Then
+                            ' A band whose profile cannot be read is skipped.
+                            Dim BandProfile As IAeccProfile = Nothing
+                            Try
+                                BandProfile = Band.Profile1
+                            Catch ex As Exception
+                            End Try
+                            If BandStyle IsNot Nothing AndAlso Band.BandStyle.Type = AeccBandStyleType.aeccBandProfileDataStyle AndAlso BandProfile IsNot Nothing AndAlso BandProfile.Name = Profile.Name Then
                                 If Band.BandStyle.Name <> NewProfileBandStyle.Name Then
                                     ' The replacement is inserted directly after the old band and
                                     ' the old one is removed at ii, so the new band takes over the

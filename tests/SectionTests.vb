@@ -75,12 +75,14 @@ Public Class SectionTests
         Dim views = CreateViews(doc, sl.Handle, "200,50")
         Assert.Equal(1, views.Count)
         Dim v = CType(views(1), IAeccSectionView)
-        Assert.Equal({"QP000", "P_AL_QU_QUPV_B_LP$_____$QuerProfil", "Querprofilplan"}, {v.Name, v.Layer, v.StyleName})
+        Assert.Equal({"QP000000", "P_AL_QU_QUPV_B_LP$_____$QuerProfil", "Querprofilplan"}, {v.Name, v.Layer, v.StyleName})
         Assert.Equal({200.0, 50, 0}, CType(v.Location, Double()))
         Assert.Same(sl, v.Parent)
         Assert.Equal({"DGM/Standard/0", "Planum/Standard/0"}, v.BandSet.Cast(Of IAeccSectionViewBandSetItem)().Select(Function(b) CType(b.Section1, IAeccSection).Name & "/" & b.BandStyle.Name & "/" & b.Gap))
         Assert.Equal({"Standard", "Standard"}, sl.Sections.Cast(Of AeccSection)().Select(Function(s) s.LabelGroups(v).Item(0).LabelStyle.Name))
         Assert.All(v.Overrides.Cast(Of IAeccSectionOverride)(), Sub(o) Assert.True(o.Draw AndAlso o.OverrideStyle))
+        ' A second view of the same sample line gets the next number.
+        Assert.Equal("QP000001", CType(CreateViews(doc, sl.Handle, "300,50")(1), IAeccSectionView).Name)
     End Sub
 
     <Fact>
@@ -114,7 +116,7 @@ Public Class SectionTests
 
         Dim scale, leftMain, leftSub, bottomMain, bottomSub As Double
         AcadVersionSpecific.getHMapObjCacheData_HMapSectionView(id(v.Handle), name, scale, leftMain, leftSub, bottomMain, bottomSub, style, styles)
-        Assert.Equal({"QP000", "Querprofilplan"}, {name, style})
+        Assert.Equal({"QP000000", "Querprofilplan"}, {name, style})
         Assert.Equal({1.0, 5, 1, 10, 1}, {scale, leftMain, leftSub, bottomMain, bottomSub})
         Assert.Equal({"Standard", "Querprofilplan"}, styles.Cast(Of String)())
         Using tr = doc.Database.TransactionManager.StartTransaction()
@@ -124,6 +126,13 @@ Public Class SectionTests
         Assert.Equal({"Ansicht", "Standard"}, {name, style})
         Assert.Equal({2.0, 2, 0.5, 20, 5}, {scale, leftMain, leftSub, bottomMain, bottomSub})
         Assert.Equal(5, CType(doc.AcadDocument, IAeccDocument).SectionViewStyles.Item("Querprofilplan").LeftAxis.MajorTickStyle.Interval)
+        ' A deleted view can be neither read nor saved.
+        Dim gone = id(v.Handle)
+        v.Delete()
+        Assert.False(AcadVersionSpecific.getHMapObjCacheData_HMapSectionView(gone, name, scale, leftMain, leftSub, bottomMain, bottomSub, style, styles))
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Assert.False(AcadVersionSpecific.saveHMapObjCacheData_HMapSectionView(tr, doc, gone, "Ansicht", 2, 2, 0.5, 20, 5, "Standard"))
+        End Using
     End Sub
 
     <Fact>
