@@ -377,8 +377,8 @@ Partial Public Class HMapDGM
 
         ''' <summary>
         ''' Every setter here writes only to the in-memory My.Settings and does not call Save.
-        ''' Rejected values show a message box and leave the old setting in place. This setter
-        ''' stores the name untrimmed; the other layer setters trim.
+        ''' Rejected values show a message box and leave the old setting in place. Layer names are
+        ''' stored trimmed.
         ''' </summary>
         <DisplayName("DGM-Objekt Layername")> _
      <Description("Name des Layers, auf dem DGM-Objekte angelegt werden")> _
@@ -389,7 +389,7 @@ Partial Public Class HMapDGM
             End Get
             Set(ByVal value As String)
                 If Not value Is Nothing AndAlso value.Trim.Length > 0 Then
-                    My.Settings.HMapDGM_CivObjLayer = value
+                    My.Settings.HMapDGM_CivObjLayer = value.Trim
                 Else
                     MsgBox("angegebener Layername ungültig")
                 End If

@@ -159,8 +159,8 @@ Partial Public Class HMapDGM
     End Function
 
     Friend Shared Function DGMExplodeToFaces(ByRef TrAct As Transaction, ByRef AcadDoc As Document, ByRef Dgm As IAeccTinSurface, ByVal addToModelSpace As Boolean, ByRef ExtentsMPoly As TORTERIO.TORTERIOAcadConn.MPolygon_TORTERIO, ByVal RaiseValue As Double, ByVal Tolerance As Double) As DBObjectCollection
-        ' Works like the MPolygon overload but tests against the TORTERIO polygon in 2D with a
-        ' fixed tolerance of 0.001.
+        ' Works like the MPolygon overload but tests against the TORTERIO polygon in 2D with the
+        ' given tolerance.
         DGMExplodeToFaces = New DBObjectCollection
         If Not Dgm Is Nothing Then
             Try
@@ -190,7 +190,7 @@ Partial Public Class HMapDGM
                                 ' when it straddles the boundary. Z is 0, so only plan
                                 ' position decides.
                                 Dim Pmid As New Point3d((((P1.X + P2.X) / 2 + P3.X) / 2), (((P1.Y + P2.Y) / 2 + P3.Y) / 2), 0)
-                                addF = ExtentsMPoly.isInside2D(Pmid, 0.001)
+                                addF = ExtentsMPoly.isInside2D(Pmid, Tolerance)
                             End If
 
                             If addF = True Then

@@ -163,7 +163,7 @@ Partial Public Class HMapDGM
                             End If
 
                             ' The projected helper polylines are erased on both the success and
-                            ' the failure path, as long as the target surface was obtained.
+                            ' the failure path; without a target surface they are only disposed.
                             DgmOutlinesCollection.Item(0).Erase()
                             DgmOutlinesCollection.Item(0).Dispose()
                             If DgmIslandsCollection.Count > 0 Then
@@ -175,6 +175,10 @@ Partial Public Class HMapDGM
 
                         Else
                             Call ISM.MessageAdd("Erstellung des Geländes fehlerhaft", "TORTERIO.HMap.HMapDGM.DGMCreateFromBoundaries")
+                            DgmOutlinesCollection.Item(0).Dispose()
+                            For Each islandCurve As Entity In DgmIslandsCollection
+                                islandCurve.Dispose()
+                            Next
                         End If
                     Else
                         Call ISM.MessageAdd("Outline für Geländeerstellung konnte nicht auf Gelände projiziert werden (Handle: &h" & Hex(DestDgmOutlines.Item(0).Handle.Value) & ")", "TORTERIO.HMap.HMapDGM.DGMCreateFromBoundaries")

@@ -21,6 +21,7 @@ Partial Public Class HMapDGM
     Public Shared Function setDGMBreakLines(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, ByRef AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document, ByVal DgmObjID As ObjectId) As Boolean
 
         Dim pRetVal As Boolean = False
+        Dim pPassFailed As Boolean = False
 
         'Sicherheitscheck
         If Not HMapDGM.Initialized Then
@@ -69,8 +70,8 @@ Partial Public Class HMapDGM
                 Try
 
                     ' Objects on the contour layer are also added here as ordinary 3D
-                    ' breaklines. An exception in this block is caught without a message, so
-                    ' the 2D pass below still runs.
+                    ' breaklines. An exception in this block is reported, and the 2D pass below
+                    ' still runs.
                     Dim myLayer As String = ""
                     If Not My.Settings.HMapDGM_BreakLine3DLayer Is Nothing Then
                         myLayer = myLayer & My.Settings.HMapDGM_BreakLine3DLayer & ","
@@ -99,7 +100,8 @@ Partial Public Class HMapDGM
 
 
                 Catch ex As Exception
-
+                    TORTERIOMessaging.MessageAdd("Fehler bei Bruchkanten 3D", "TORTERIO.HMap.HMapDGM.setDGMBreakLines", ex, TORTERIOMessaging.MsgTypes.Undefined, False, Nothing)
+                    pPassFailed = True
                 End Try
 
                 'JetztPolys als 2D Bruchkanten verarbeiten
@@ -109,7 +111,7 @@ Partial Public Class HMapDGM
                     'Layer normalisieren
                     Dim myLayer As String = ""
                     ' A Nothing setting raises an exception here, and the Catch below then
-                    ' skips the whole 2D pass without a message.
+                    ' reports it and skips the whole 2D pass.
                     myLayer = My.Settings.HMapDGM_BreakLine2DLayer.Replace(";", ",").Replace(",,", ",")
 
                     'wenn der Layer spezifiziert ist...
@@ -182,15 +184,15 @@ Partial Public Class HMapDGM
                         pAeccTin.Update()
                     End If
                 Catch ex As Exception
-
+                    TORTERIOMessaging.MessageAdd("Fehler bei Bruchkanten 2D", "TORTERIO.HMap.HMapDGM.setDGMBreakLines", ex, TORTERIOMessaging.MsgTypes.Undefined, False, Nothing)
+                    pPassFailed = True
                 End Try
 
                 ' Rebuilt once after both passes so the surface takes in all added breaklines.
                 pAeccTin.Rebuild()
 
-                ' Set to True once the surface was reached, even if either breakline pass
-                ' failed inside its own Try.
-                pRetVal = True
+                ' True once the surface was reached and neither breakline pass failed.
+                pRetVal = Not pPassFailed
 
             End If
 
@@ -307,7 +309,7 @@ raus2:
                     Dim pT3Dpoly() As Point3dCollection = Nothing
 
                     ''wenn die Variable daneben ist dann suchen wir nach Strecken
-                    If Not My.Settings.HMapDGM_BreakLine3DLayer Is Nothing AndAlso My.Settings.HMapDGM_BreakLineContourBreakLayer.Length > 0 Then
+                    If Not My.Settings.HMapDGM_BreakLineContourBreakLayer Is Nothing AndAlso My.Settings.HMapDGM_BreakLineContourBreakLayer.Length > 0 Then
 
                         pSelectionSet2 = TORTERIOAcTools.getSelectionSet_ByObjectType(AcadDoc.Editor, "*", My.Settings.HMapDGM_BreakLineContourBreakLayer, True, False, "")
                         If Not pSelectionSet2 Is Nothing AndAlso pSelectionSet2.Count > 0 Then
@@ -343,6 +345,8 @@ raus2:
                             TORTERIOMessaging.MessageAdd("keine Bruchkanten für Höhenlinienknickung gefunden", "TORTERIO.HMap.HMapDGM.setDGMContourBreaks", Nothing, TORTERIOMessaging.MsgTypes.Undefined, False, Nothing)
                             pBreakLine3DExists = False
                         End If
+                    Else
+                        pBreakLine3DExists = False
                     End If
 
                     'Dreiecksinformation besorgen

@@ -90,6 +90,7 @@ Partial Public Class HMapDGM
             setDGMBreakLines3D = Not BreakLine Is Nothing
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Bruchkanten können nicht hinzugefügt werden", "TORTERIO.HMap.HMapDGM.setDGMBreakLines3D", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+            setDGMBreakLines3D = False
         End Try
     End Function
     Private Shared Function setDGMContourBreakLines3D(ByRef Surf As Autodesk.AECC.Interop.Land.IAeccTinSurface, _
@@ -104,6 +105,7 @@ Partial Public Class HMapDGM
             setDGMContourBreakLines3D = Not BreakLine Is Nothing
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Bruchkanten können nicht hinzugefügt werden", "TORTERIO.HMap.HMapDGM.setDGMContourBreakLines3D", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+            setDGMContourBreakLines3D = False
         End Try
     End Function
     Private Shared Function setDGMBreakLines2D(ByRef Surf As Autodesk.AECC.Interop.Land.IAeccTinSurface, _
@@ -118,6 +120,7 @@ Partial Public Class HMapDGM
             setDGMBreakLines2D = Not BreakLine Is Nothing
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Bruchkanten können nicht hinzugefügt werden", "TORTERIO.HMap.HMapDGM.setDGMBreakLines2D", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+            setDGMBreakLines2D = False
         End Try
     End Function
 

@@ -270,15 +270,8 @@ Partial Public Class HMapDGM
                         If x_st.ContourStyle.MajorContourInterval <> pContourADist _
                                 OrElse x_st.ContourStyle.MinorContourInterval <> pContourBDist _
                                 Then
-                            ' The ratio must be read before the minor interval is overwritten. The
-                            ' major interval is then derived from the new minor interval and the
-                            ' old ratio, so pContourADist itself is not applied. Example: old
-                            ' major 5 and minor 1 give a ratio of 5; a new minor of 0.5 yields a
-                            ' major of 2.5.
-                            Dim pInt As Double = x_st.ContourStyle.MajorContourInterval / x_st.ContourStyle.MinorContourInterval
-
                             x_st.ContourStyle.MinorContourInterval = pContourBDist
-                            x_st.ContourStyle.MajorContourInterval = pContourBDist * pInt
+                            x_st.ContourStyle.MajorContourInterval = pContourADist
                         End If
                         If x_st.ContourStyle.SmoothContours <> pContourSmooth Then x_st.ContourStyle.SmoothContours = pContourSmooth
                         '### Face Style ######################################

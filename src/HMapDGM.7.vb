@@ -238,13 +238,12 @@ Public Class HMapDGMGradingObj
 
             Dim _3dCutCurve As Curve = HMapDGM.createCurveFromDgmHeights(cDtm, DtmCutCurve)
 
-            ' The draped boundary is added to the database before the null check, because it must
-            ' be a database object to serve as breakline and border. It is erased again once the
-            ' surface is built.
-            acBlockTableRecord.AppendEntity(_3dCutCurve)
-            TrAct.AddNewlyCreatedDBObject(_3dCutCurve, True)
-
             If Not _3dCutCurve Is Nothing Then
+                ' The draped boundary is added to the database, because it must be a database
+                ' object to serve as breakline and border. It is erased again once the surface is
+                ' built.
+                acBlockTableRecord.AppendEntity(_3dCutCurve)
+                TrAct.AddNewlyCreatedDBObject(_3dCutCurve, True)
 
                 Dim curMinHeight As Double
                 Dim curMaxHeight As Double

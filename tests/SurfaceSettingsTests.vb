@@ -110,15 +110,19 @@ Public Class SurfaceSettingsTests
                 Assert.Equal({"HMap-Frage: Zeichnungsbezogene DGM-Einstellung, Update durchführen berechnet alle DGM's neu?"}, boxes.Texts)
             End Using
             Assert.False(TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(logged))
-            ' The major interval keeps the old ratio 10 to the new minor interval; only elevation texts are rewritten.
+            ' Both intervals are taken as given; only elevation texts are rewritten.
             Dim back As New Values()
             Assert.True(back.Read(id))
-            Assert.Equal("False True False False False True False | 5 0.5 20 10 5 1.8 105 | [H=][] 3", back.ToString())
+            Assert.Equal("False True False False False True False | 10 0.5 20 10 5 1.8 105 | [H=][] 3", back.ToString())
             Assert.Equal({"H=<[DGM-Höhe(Um|P3|RN|AP|Sn|OF)]> 0.0018 0.0006", "<[Name(CP)]> 0.003 0"}, Texts(doc, 0))
             Assert.Equal({"H=<[DGM-Höhe(Um|P3|RN|AP|Sn|OF)]> 0.0018 0.0006"}, Texts(doc, 1))
             Dim style As IAeccSurfaceStyle = CType(doc.AcadDocument, IAeccDocument).SurfaceStyles.Item("DGM7")
             Assert.False(style.BoundaryStyle.DisplayStyle2d.Visible Or style.TriangleStyle.DisplayStyle2d.Visible Or style.GridStyle.DisplayStyle2d.Visible)
             Assert.Equal(9, CType(surf.OutputTriangles, Double()).Length)
+            ' Only the major interval changed.
+            back.ContourADist = 2
+            Assert.True(back.Save(doc, id))
+            Assert.Equal({2.0, 0.5}, {style.ContourStyle.MajorContourInterval, style.ContourStyle.MinorContourInterval})
 
             Assert.True(back.SaveAsDefaults())
             Settings.Default.Reload()
