@@ -80,7 +80,11 @@ Public Class F_CivilStyleImport
             Dim tmpImportDocWasOpen As Boolean = False
             If HMapDGMV2.HMapAeccDocHandling.openAeccDoc(TXT_DwgName.Text.Trim, tmpImportDoc, tmpImportDocWasOpen) Then
                 ' The fields and the list change only after a successful open. A failed open
-                ' leaves the previous template and its list in place.
+                ' leaves the previous template and its list in place. A template this dialog
+                ' opened before stays its own when opened again, or is closed for another one.
+                If pImportDoc IsNot Nothing AndAlso Not pImportDocWasOpen Then
+                    If tmpImportDoc Is pImportDoc Then tmpImportDocWasOpen = False Else pImportDoc.Close(False)
+                End If
                 pImportDoc = tmpImportDoc
                 pImportDocWasOpen = tmpImportDocWasOpen
                 CHKLST_Styles.Items.Clear()
@@ -106,6 +110,7 @@ Public Class F_CivilStyleImport
     End Sub
 
     Private Sub CMD_Import_Click(sender As Object, e As EventArgs) Handles CMD_Import.Click
+        Dim aMsgLater As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID
         If (pDestDoc Is Nothing) Then
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("ZielDwg nicht definiert", "TORTERIO.HMap.F_CivilStyleImport.CMD_Import_Click")
         ElseIf (pImportDoc Is Nothing) Then
@@ -144,7 +149,7 @@ Public Class F_CivilStyleImport
                                     ' Database that ExportTo writes into. If the cast fails, the
                                     ' Catch below reports it for this style only.
                                     pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
-                                    pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
+                                    If pLabelStyleSet IsNot Nothing Then pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
                                 End If
 
                             Case CivilStyleTypeEnum.AeccProfileStyle
@@ -207,6 +212,7 @@ Public Class F_CivilStyleImport
             ' whatever was imported.
             pDestDoc.Application.Update()
         End If
+        If TORTERIOTools.TORTERIOMessaging.MessagesErrOccured(aMsgLater) Then TORTERIOTools.TORTERIOMessaging.MessagesShow(aMsgLater)
     End Sub
 
     Private Sub CMD_OK_Click(sender As Object, e As EventArgs) Handles CMD_OK.Click

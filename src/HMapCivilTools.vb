@@ -263,7 +263,7 @@ Public Class HMapCivilTools
             End If
             acTransaction.Commit()
         Catch ex As Exception
-
+            TORTERIOTools.TORTERIOMessaging.MessageAdd("Styles could not be read from current drawing.", "TORTERIO.HMap.HMapCivilTools.getStylesByLayer", ex)
         Finally
             If Not acTransaction Is Nothing Then
                 acTransaction.Dispose()
@@ -276,8 +276,8 @@ Public Class HMapCivilTools
 
 
         End Try
-        ' The table is returned even when the scan failed. The catch above discards the error, so
-        ' the caller gets whatever rows were added before it.
+        ' The table is returned even when the scan failed. The catch above logs the error for the
+        ' caller to show, with whatever rows were added before it.
         Return StyleLayerItem.StyleLayerItems
     End Function
     ''' <summary>

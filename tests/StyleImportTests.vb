@@ -3,7 +3,6 @@ Imports Autodesk.AECC.Interop.Land
 Imports Autodesk.AECC.Interop.UiLand
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports TORTERIO.HMap
-Imports TORTERIO.TORTERIOTools
 Imports Xunit
 
 Public Class StyleImportTests
@@ -32,6 +31,7 @@ Public Class StyleImportTests
             Dialogs.WhenShown(Of F_CivilStyleImport)(
                 Sub(f)
                     If method = 0 Then f.TXT_DwgName.Text = Template
+                    f.CMD_DwgOpen.PerformClick()
                     f.CMD_DwgOpen.PerformClick()
                     seen = f.L_LabelStyle.Text & " " & f.TXT_DwgName.Text & " " & TemplatesOpen() & " " &
                            String.Join(",", Enumerable.Range(0, f.CHKLST_Styles.Items.Count).Select(Function(i) f.CHKLST_Styles.Items(i).ToString() & If(f.CHKLST_Styles.GetItemChecked(i), "+", "-")))
@@ -62,25 +62,30 @@ Public Class StyleImportTests
                     f.CMD_DwgOpen.PerformClick()
                     shown.Add(Dialogs.CloseMessages())
                 Next
-                Dim before = TORTERIOMessaging.MessagesLastID()
                 f.CMD_Import.PerformClick()
+                shown.Add(Dialogs.CloseMessages())
                 f.TXT_DwgName.Text = Template
                 f.CMD_DwgOpen.PerformClick()
                 For i As Integer = 0 To f.CHKLST_Styles.Items.Count - 1
                     f.CHKLST_Styles.SetItemChecked(i, False)
                 Next
                 f.CMD_Import.PerformClick()
-                TORTERIOMessaging.MessagesShow(before)
+                shown.Add(Dialogs.CloseMessages())
+                ' Another template closes the one opened before; its "Achse" has no label style set.
+                f.TXT_DwgName.Text = IO.Path.Combine(IO.Path.GetDirectoryName(Template), "style_names.dwg.txt")
+                f.CMD_DwgOpen.PerformClick()
+                shown.Add(TemplatesOpen())
+                f.RAD_ImportUsage02.Checked = True
+                f.CMD_Import.PerformClick()
                 shown.Add(Dialogs.CloseMessages())
                 f.CMD_OK.PerformClick()
             End Sub)
         Assert.True(AcadVersionSpecific.importCivilStyle(HMapDGM.CivilStyleTypeEnum.AeccAlignmentStyle))
         Assert.All(shown.Take(2), Sub(s) Assert.Contains("Kein Zeichnungsname angegeben", s))
-        Dim logged = shown(2).Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
-        Assert.Equal(2, logged.Length)
-        Assert.Contains("VorlageDwg nicht definiert", logged(0))
-        Assert.Contains("Keine Stile für Import ausgewählt", logged(1))
-        Assert.Equal("Standard=Grundstil, Achse=alt", Held(target.AlignmentStyles))
+        Assert.Contains("VorlageDwg nicht definiert", shown(2))
+        Assert.Contains("Keine Stile für Import ausgewählt", shown(3))
+        Assert.Equal({"", ""}, shown.Skip(4))
+        Assert.Equal("Standard=Grundstil, Achse=alt, Achse.1=alt", Held(target.AlignmentStyles))
         Assert.Equal("", TemplatesOpen())
         target.Close(False)
     End Sub

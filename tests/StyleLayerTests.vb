@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports Autodesk.AutoCAD.ApplicationServices
 Imports TORTERIO.HMap
 Imports Xunit
 
@@ -18,6 +19,13 @@ Public Class StyleLayerTests
                       "TableStyle/Mengen/TitleText/Plan/C-TABLE"}, rows)
         Assert.Equal(3, bar.Maximum)
         Assert.Equal(bar.Maximum, bar.Value)
+        ' With no drawing open the scan fails, and the window says so.
+        Core.Application.DocumentManager.MdiActiveDocument = Nothing
+        Using f As New F_StyleLayerList()
+            f.Show()
+            f.CMD_Start.PerformClick()
+            Assert.Contains("could not be read", Dialogs.CloseMessages())
+        End Using
     End Sub
 
 End Class
