@@ -17,7 +17,7 @@ Imports System.Runtime.InteropServices.Marshal
 Imports TORTERIO.TORTERIOTools
 Imports TORTERIO.TORTERIOAcadConn
 Imports TORTERIO.TORTERIOStringLib
-Imports AcadDocumentLock = Autodesk.AutoCAD.DatabaseServices.DocumentLock
+Imports AcadDocumentLock = Autodesk.AutoCAD.ApplicationServices.DocumentLock
 
 
 
