@@ -282,14 +282,11 @@ Partial Public Class HMapDGM
         Public Function getOffsetEdge(ByVal Index As Integer) As myEdge
             ' liefert zur Kante die Offsetkante, die abseits der angebundenen outer-3D-Face liegt
             Dim retval As myEdge = Nothing
-            Dim curFace As myFace = Nothing
             Dim curOuterPnt() As Double = Nothing
             Select Case Index
                 Case 0
-                    curFace = pFace0
                     curOuterPnt = pFace0.getPointNotOnEdge(Me)
                 Case 1
-                    curFace = pFace1
                     curOuterPnt = pFace1.getPointNotOnEdge(Me)
             End Select
             ' Both ends are moved toward the same face point by pContourBreakLineOffset. A face
@@ -309,8 +306,6 @@ Partial Public Class HMapDGM
         ''' </summary>
         Private Function getOffsetPoint(ByVal P1 As Double(), ByVal DirPnt As Double(), ByVal Dist As Double) As Double()
             ' liefert Punkt2 um Distance DIST verschoben in Richtung Punkt DirPnt
-            Dim P1T As New Point3d(P1)
-            Dim DirPntT As New Point3d(DirPnt)
             Dim retvalP2T As Point3d
             retvalP2T = TORTERIOAcTools.LineSetLength(New Point3d(P1), New Point3d(DirPnt), Dist)
 

@@ -370,9 +370,6 @@ raus2:
                     Dim pBrkLines() As myBrkLine = Nothing 'Bruchkantenvertizes in Bruchkanten umwandeln
                     Dim pFaces() As myFace = Nothing    'Die Triangles zu Flächen verarbeiten
 
-                    Dim pBrkLineList As Microsoft.VisualBasic.Collection = New Microsoft.VisualBasic.Collection  'collOfBrkLines
-                    Dim pBrkLineOffsetList As Microsoft.VisualBasic.Collection = New Microsoft.VisualBasic.Collection 'collOfOffsetBrkLines
-
                     If pBreakLine3DExists Then
 
                         'Bruchkanten zu Geometrieformat transferieren

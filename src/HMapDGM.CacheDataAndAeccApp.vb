@@ -44,13 +44,11 @@ Partial Public Class HMapDGM
             As Boolean
 
         Dim pRetVal As Boolean
-        Dim pAeccSurfaces As Autodesk.AECC.Interop.Land.IAeccSurfaces
 
         pRetVal = False
         ' Both the handle and the module initialisation must be valid. Otherwise nothing is read,
         ' the ByRef values stay as passed in and False is returned.
         If ObjID.IsValid = True AndAlso Initialized = True Then
-            pAeccSurfaces = Nothing
             Try
                 pAeccAppCOM = getAeccApp()
                 '### AECC.Document ###########################################
@@ -111,7 +109,6 @@ Partial Public Class HMapDGM
             Catch ex As Exception
                 TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("in der aktuellen DWG kann auf 'Surfaces' nicht zugegriffen werden, Abbruch", True, False, True)
             Finally
-                pAeccSurfaces = Nothing
             End Try
         Else
             TORTERIOAcadConn.TORTERIOAcConn.AcSendMessage("LandUI oder Geländeobjekt kann nicht initialisiert werden, Abbruch", True, False, True)
@@ -159,13 +156,11 @@ Partial Public Class HMapDGM
 
         Dim pRetVal As Boolean
         Dim pAeccDoc As AECC.UiLand.IAeccDocument
-        Dim pAeccSurfaces As Autodesk.AECC.Interop.Land.IAeccSurfaces
 
         pRetVal = False
         ' Style and surface changes are written straight to the live objects. If an exception
         ' occurs midway, the settings already written stay changed and False is returned.
         If ObjID.IsValid = True AndAlso Initialized = True Then
-            pAeccSurfaces = Nothing
             Try
                 pAeccAppCOM = getAeccApp()
                 '### AECC.Document ###########################################
@@ -311,7 +306,6 @@ Partial Public Class HMapDGM
             Catch ex As Exception
                 TORTERIOMessaging.MessageAdd("In der aktuellen DWG kann auf 'Surfaces' nicht zugegriffen werden", "TORTERIO.HMap.HMapDGM.saveCacheData", ex)
             Finally
-                pAeccSurfaces = Nothing
             End Try
         Else
             TORTERIOMessaging.MessageAdd("LandUI oder Geländeobjekt kann nicht initialisiert werden", "TORTERIO.HMap.HMapDGM.saveCacheData")
