@@ -122,9 +122,9 @@ Partial Public Class HMapDGM
                         If Not pSelectionSet Is Nothing AndAlso pSelectionSet.Count > 0 Then
 
                             'Die Objekte in einem Zwischenarray sammeln und bei Überschreiten der Grenze das Array zur Funktion senden und die Zählervariable zurücksetzen
-                            Dim myCounter As Integer = 0
-                            Dim myCounter2 As Integer = 0
-                            Dim myCounter3 As Integer = 0
+                            Dim ElementCount As Integer = 0
+                            Dim BrkLineArrCounter As Integer = 0
+                            Dim BreakLinePackageCounter As Integer = 0
 
                             Dim pTmpBreaks(99) As Autodesk.AutoCAD.Interop.Common.AcadEntity
 
@@ -145,16 +145,16 @@ Partial Public Class HMapDGM
                                         ' needs LINE at the end of the name.
                                         If pAcadEntity.ObjectName.ToUpper Like "*POLY*" OrElse pAcadEntity.ObjectName.ToUpper Like "*LINE*" Then
 
-                                            pTmpBreaks(myCounter2) = pAcadEntity
+                                            pTmpBreaks(BrkLineArrCounter) = pAcadEntity
 
-                                            myCounter = myCounter + 1
-                                            myCounter2 = myCounter2 + 1
+                                            ElementCount = ElementCount + 1
+                                            BrkLineArrCounter = BrkLineArrCounter + 1
 
                                             'Wenn wir die Maximalobjektzahl erreicht/überschritten haben, dann senden wir den Schwanz
-                                            If myCounter2 > pTmpBreaks.GetUpperBound(0) Then
-                                                setDGMBreakLines2D(pAeccTin, pTmpBreaks, myCounter3)
-                                                myCounter3 = myCounter3 + 1
-                                                myCounter2 = 0
+                                            If BrkLineArrCounter > pTmpBreaks.GetUpperBound(0) Then
+                                                setDGMBreakLines2D(pAeccTin, pTmpBreaks, BreakLinePackageCounter)
+                                                BreakLinePackageCounter = BreakLinePackageCounter + 1
+                                                BrkLineArrCounter = 0
                                                 ReDim pTmpBreaks(99)
                                             End If
 
@@ -165,19 +165,19 @@ Partial Public Class HMapDGM
                             Next
 
                             'Restlichen Inhalt des temporären Arrays senden
-                            If myCounter2 > 0 Then
+                            If BrkLineArrCounter > 0 Then
                                 ' Trims the unused Nothing slots so the last batch holds only
                                 ' filled entries. With 250 curves, batches 0 and 1 carry 100
                                 ' each and batch 2 carries 50.
-                                ReDim Preserve pTmpBreaks(myCounter2 - 1)
+                                ReDim Preserve pTmpBreaks(BrkLineArrCounter - 1)
 
-                                setDGMBreakLines2D(pAeccTin, pTmpBreaks, myCounter3)
+                                setDGMBreakLines2D(pAeccTin, pTmpBreaks, BreakLinePackageCounter)
                             End If
 
 
                             ' The count is of curves handed to the add calls, not of
                             ' breaklines confirmed on the surface.
-                            TORTERIOAcConn.AcSendMessage(vbCrLf & "Bruchkanten 2D: " & myCounter.ToString & " hinzugefügt", True, False, True)
+                            TORTERIOAcConn.AcSendMessage(vbCrLf & "Bruchkanten 2D: " & ElementCount.ToString & " hinzugefügt", True, False, True)
 
                         End If
                         'Änderungen berücksichtigen
@@ -522,9 +522,9 @@ raus2:
                     'Jetzt sind die Bruchkanten generiert -> von der ACAD-Auflistung in ein AC-Objekt-Array kopieren
                     If pBreakLine3DExists Then
                         'hier die entstandenen Offsets ablegen und an die Funktion aufgeteilt senden
-                        Dim myCounter As Integer = 0
-                        Dim myCounter2 As Integer = 0
-                        Dim myCounter3 As Integer = 0
+                        Dim ElementCount As Integer = 0
+                        Dim BrkLineArrCounter As Integer = 0
+                        Dim BreakLinePackageCounter As Integer = 0
 
                         Dim pNewBreakLines(99) As Autodesk.AutoCAD.Interop.Common.AcadEntity
 
@@ -532,26 +532,26 @@ raus2:
 
                             ' The COM wrapper is stored because the surface call takes an
                             ' array of COM entities.
-                            pNewBreakLines(myCounter2) = pLine1.AcadObject
+                            pNewBreakLines(BrkLineArrCounter) = pLine1.AcadObject
 
-                            myCounter = myCounter + 1
-                            myCounter2 = myCounter2 + 1
+                            ElementCount = ElementCount + 1
+                            BrkLineArrCounter = BrkLineArrCounter + 1
 
                             'Wenn wir die Maximalobjektzahl erreicht/überschritten haben, dann senden wir den Schwanz
-                            If myCounter2 > pNewBreakLines.GetUpperBound(0) Then
-                                setDGMContourBreakLines3D(pAeccTin, pNewBreakLines, myCounter3)
-                                myCounter3 = myCounter3 + 1
-                                myCounter2 = 0
+                            If BrkLineArrCounter > pNewBreakLines.GetUpperBound(0) Then
+                                setDGMContourBreakLines3D(pAeccTin, pNewBreakLines, BreakLinePackageCounter)
+                                BreakLinePackageCounter = BreakLinePackageCounter + 1
+                                BrkLineArrCounter = 0
                                 ReDim pNewBreakLines(99)
                             End If
                         Next
 
-                        If myCounter2 > 0 Then
-                            ReDim Preserve pNewBreakLines(myCounter2 - 1)
-                            setDGMContourBreakLines3D(pAeccTin, pNewBreakLines, myCounter3)
+                        If BrkLineArrCounter > 0 Then
+                            ReDim Preserve pNewBreakLines(BrkLineArrCounter - 1)
+                            setDGMContourBreakLines3D(pAeccTin, pNewBreakLines, BreakLinePackageCounter)
                         End If
 
-                        TORTERIOAcConn.AcSendMessage(vbCrLf & "Contour Bruchkanten: " & myCounter.ToString & " hinzugefügt", True, False, True)
+                        TORTERIOAcConn.AcSendMessage(vbCrLf & "Contour Bruchkanten: " & ElementCount.ToString & " hinzugefügt", True, False, True)
 
                     End If
                     'Alle Objekte in der pOffsets1-Kollektion löschen
@@ -611,9 +611,9 @@ raus:
         Try
 
             'Die Objekte in einem Zwischenarray sammeln und bei Überschreiten der Grenze das Array zur Funktion senden und die Zählervariable zurücksetzen
-            Dim myCounter As Integer = 0
-            Dim myCounter2 As Integer = 0
-            Dim myCounter3 As Integer = 0
+            Dim ElementCount As Integer = 0
+            Dim BrkLineArrCounter As Integer = 0
+            Dim BreakLinePackageCounter As Integer = 0
 
             Dim pUpperBreakLines(99) As Autodesk.AutoCAD.Interop.Common.AcadEntity
 
@@ -632,19 +632,19 @@ raus:
                         ' matches POLY anywhere in the name.
                         If pAcadEntity.ObjectName.ToUpper Like "*POLY*" OrElse pAcadEntity.ObjectName.ToUpper Like "*LINE" Then
 
-                            pUpperBreakLines(myCounter2) = pAcadEntity
+                            pUpperBreakLines(BrkLineArrCounter) = pAcadEntity
 
-                            myCounter = myCounter + 1
-                            myCounter2 = myCounter2 + 1
+                            ElementCount = ElementCount + 1
+                            BrkLineArrCounter = BrkLineArrCounter + 1
 
 
                             'Wenn wir die Maximalobjektzahl erreicht/überschritten haben, dann senden wir den Schwanz
-                            If myCounter2 > pUpperBreakLines.GetUpperBound(0) Then
+                            If BrkLineArrCounter > pUpperBreakLines.GetUpperBound(0) Then
                                 ' Calls the overload that takes the COM entity array and the
                                 ' batch number.
-                                setDGMBreakLines3D(Surf, pUpperBreakLines, myCounter3)
-                                myCounter3 = myCounter3 + 1
-                                myCounter2 = 0
+                                setDGMBreakLines3D(Surf, pUpperBreakLines, BreakLinePackageCounter)
+                                BreakLinePackageCounter = BreakLinePackageCounter + 1
+                                BrkLineArrCounter = 0
                                 ReDim pUpperBreakLines(99)
                             End If
 
@@ -656,14 +656,14 @@ raus:
             Next
 
             'Restlichen Inhalt des temporären Arrays senden
-            If myCounter2 > 0 Then
-                ReDim Preserve pUpperBreakLines(myCounter2 - 1)
-                setDGMBreakLines3D(Surf, pUpperBreakLines, myCounter3)
+            If BrkLineArrCounter > 0 Then
+                ReDim Preserve pUpperBreakLines(BrkLineArrCounter - 1)
+                setDGMBreakLines3D(Surf, pUpperBreakLines, BreakLinePackageCounter)
             End If
 
             ' The count is of curves handed to the add calls, including those in the last
             ' partial batch.
-            If SendMessage Then TORTERIOAcConn.AcSendMessage(vbCrLf & "Bruchkanten 3D: " & myCounter.ToString & " hinzugefügt", True, False, True)
+            If SendMessage Then TORTERIOAcConn.AcSendMessage(vbCrLf & "Bruchkanten 3D: " & ElementCount.ToString & " hinzugefügt", True, False, True)
 
         Catch ex As Exception
             TORTERIOMessaging.MessageAdd("Bruchkanten können nicht hinzugefügt werden", "TORTERIO.HMap.HMapDGM.setDGMBreakLines3D", Nothing, TORTERIOMessaging.MsgTypes.Undefined, False, Nothing)
