@@ -98,9 +98,9 @@ Partial Public Class HMapDGM
                                 ReDim Preserve aEntArray(DgmIslandsCollection.Count)
                                 Dim I As Integer = 1
                                 For Each islandCurve As Entity In DgmIslandsCollection
-                                    blockTableRecordOut.AppendEntity(CType(islandCurve, Entity))
-                                    TrAct.AddNewlyCreatedDBObject(CType(islandCurve, DBObject), True)
-                                    aEntArray(I) = CType(islandCurve, DBObject).AcadObject
+                                    blockTableRecordOut.AppendEntity(islandCurve)
+                                    TrAct.AddNewlyCreatedDBObject(islandCurve, True)
+                                    aEntArray(I) = islandCurve.AcadObject
                                     I += 1
                                 Next
                             End If

@@ -230,8 +230,7 @@ Public Class HMapDGMGradingObj
         Try
             Dim acEntPLKontur As Polyline3d = Nothing
             Dim acBlockTableRecord As BlockTableRecord = _
-                CType(TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), _
-                BlockTableRecord)
+                TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
 
             Dim cDtm As IAeccSurface = _
                 TORTERIOAcadConn.TORTERIOAcTools.getObjectByObjectID(TrAct, DtmObjID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead).AcadObject
@@ -338,7 +337,7 @@ Public Class HMapDGMGradingObj
                         ' curve forms the inner breakline.
                         HMapDGM.setDGMBreakLines3D(cDgmNew, CType(_3dCutCurve, DBObject), False)
                         HMapDGM.setDGMBreakLines3D(cDgmNew, CType(dgRefObj, DBObject), False)
-                        HMapDGM.setDGMBorder(cDgmNew, CType(_3dCutCurve, Curve), DestDgmName & "_Outer", False, True, False)
+                        HMapDGM.setDGMBorder(cDgmNew, _3dCutCurve, DestDgmName & "_Outer", False, True, False)
 
                         If Not cDgmNew Is Nothing Then
                             If ExplodeToFaces Then
