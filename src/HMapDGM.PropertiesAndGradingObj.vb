@@ -228,7 +228,6 @@ Public Class HMapDGMGradingObj
         Dim retVal As New DBObjectCollection
 
         Try
-            Dim acEntPLKontur As Polyline3d = Nothing
             Dim acBlockTableRecord As BlockTableRecord = _
                 TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
 
