@@ -347,7 +347,7 @@ Partial Public Class HMapDGM
 
                         ' A surface named HMapTemp is kept. Any other copy is deleted once its
                         ' triangles are read, as the faces carry their own coordinates.
-                        If DestDGMCOM.Name <> "HMapTemp" Then
+                        If DestDGMCOM.Name <> HMapTempSurf.TempDgmName Then
                             DestDGMCOM.Delete()
                         End If
                         DGMCopyAndSplit = resultsExpl
@@ -361,7 +361,7 @@ Partial Public Class HMapDGM
                     ' On a failed border step the partial copy is removed unless it is the
                     ' HMapTemp surface.
                     If Not DestDGMCOM Is Nothing Then
-                        If Not DestDGMCOM.Name = "HMapTemp" Then
+                        If Not DestDGMCOM.Name = HMapTempSurf.TempDgmName Then
                             DestDGMCOM.Delete()
                         End If
                     End If

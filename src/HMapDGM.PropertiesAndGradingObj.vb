@@ -344,7 +344,7 @@ Public Class HMapDGMGradingObj
 
 
                                 'DGM Löschen
-                                If cDgmNew.Name <> "HMapTemp" Then
+                                If cDgmNew.Name <> HMapTempSurf.TempDgmName Then
                                     cDgmNew.Delete()
                                 End If
                             Else
