@@ -337,15 +337,15 @@ Partial Public Class HMapDGM
         Friend Function getPointNotOnEdge(ByRef Edge As myEdge) As Double()
             'liefert einen Punkt der Face, der nicht auf Edge liegt; Null bei Fehler
             Dim retval() As Double = Nothing
-            Dim curEdges As myEdge
-            For Each curEdges In pEdges
+            Dim curEdge As myEdge
+            For Each curEdge In pEdges
                 ' A corner is on Edge when X and Y both match the same end of Edge, within
                 ' pPointEqualTolerance; Z is not compared.
-                If (Math.Abs(Edge.pPntStart(0) - curEdges.pPntStart(0)) <= pPointEqualTolerance AndAlso Math.Abs(Edge.pPntStart(1) - curEdges.pPntStart(1)) <= pPointEqualTolerance) OrElse _
-                   (Math.Abs(Edge.pPntEnd(0) - curEdges.pPntStart(0)) <= pPointEqualTolerance AndAlso Math.Abs(Edge.pPntEnd(1) - curEdges.pPntStart(1)) <= pPointEqualTolerance) Then
+                If (Math.Abs(Edge.pPntStart(0) - curEdge.pPntStart(0)) <= pPointEqualTolerance AndAlso Math.Abs(Edge.pPntStart(1) - curEdge.pPntStart(1)) <= pPointEqualTolerance) OrElse _
+                   (Math.Abs(Edge.pPntEnd(0) - curEdge.pPntStart(0)) <= pPointEqualTolerance AndAlso Math.Abs(Edge.pPntEnd(1) - curEdge.pPntStart(1)) <= pPointEqualTolerance) Then
                     ' nicht diese Kante ok
                 Else
-                    retval = curEdges.pPntStart
+                    retval = curEdge.pPntStart
                     Exit For
                 End If
             Next

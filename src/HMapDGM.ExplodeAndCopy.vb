@@ -87,8 +87,8 @@ Partial Public Class HMapDGM
             End Try
 
             If Not ExtentsMPoly Is Nothing Then
-                Dim BlockTable As BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
-                BlockTable.AppendEntity(ExtentsMPoly)
+                Dim addTo As BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, AcadDoc.Database, OpenMode.ForWrite)
+                addTo.AppendEntity(ExtentsMPoly)
                 TrAct.AddNewlyCreatedDBObject(ExtentsMPoly, True)
             End If
         End If
