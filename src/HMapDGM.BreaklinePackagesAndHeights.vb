@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports TORTERIOAcadConn = TORTERIO.TORTERIOAcadConn.TORTERIOAcConn
+Imports TORTERIOAcConn = TORTERIO.TORTERIOAcadConn.TORTERIOAcConn
 Imports TORTERIOAcadTools = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 Imports TORTERIOCurveSegmented = TORTERIO.TORTERIOAcadConn.TORTERIOCurveSegmented
 Imports AeccDb = Autodesk.AECC.Interop.Land
@@ -61,7 +61,7 @@ Partial Public Class HMapDGM
                 setDGMBreakLines3D(Surf, BrkLineArr, BreakLinePackageCounter)
             End If
             ' ElementCount counts the curves collected, not the break lines the surface accepted.
-            If SendMessage Then TORTERIOAcadConn.AcSendMessage(vbCrLf & "Bruchkanten " & "3D: " & ElementCount.ToString & " hinzugefügt", True, False, True)
+            If SendMessage Then TORTERIOAcConn.AcSendMessage(vbCrLf & "Bruchkanten " & "3D: " & ElementCount.ToString & " hinzugefügt", True, False, True)
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Bruchkanten können nicht hinzugefügt werden", "TORTERIO.HMap.HMapDGM.setDGMBreakLines3D", Nothing, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
             setDGMBreakLines3D = False
@@ -150,12 +150,12 @@ Partial Public Class HMapDGM
             AeccDocument = AeccDocCOM
             ' The command is only queued here; the true result means the text was sent, not that
             ' labels exist.
-            TORTERIOAcadConn.AcSendCommand("_AddContourLabeling" & vbCr)
+            TORTERIOAcConn.AcSendCommand("_AddContourLabeling" & vbCr)
             ' With more than one surface, the command is expected to ask for one. The surface is
             ' answered by handle through a LISP handent expression; for example, handle 2A5 is
             ' sent as (handent "2A5").
             If AeccDocument.Surfaces.Count > 1 Then
-                TORTERIOAcadConn.AcSendCommand("(handent """ & Hex(DgmObjID.Handle.Value) & """)" & vbCr)
+                TORTERIOAcConn.AcSendCommand("(handent """ & Hex(DgmObjID.Handle.Value) & """)" & vbCr)
             End If
             setDGMContourText = True
         Catch ex As Exception
@@ -187,7 +187,7 @@ Partial Public Class HMapDGM
                                          ) As Autodesk.AutoCAD.DatabaseServices.ObjectId
         ' Every failure path below leaves this null ObjectId as the result.
         getDgmIDByName = New Autodesk.AutoCAD.DatabaseServices.ObjectId
-        If Not Initialized Then Init(TORTERIOAcadConn.AcadAppCOM)
+        If Not Initialized Then Init(TORTERIOAcConn.AcadAppCOM)
         If Initialized AndAlso Not DgmName Is Nothing AndAlso DgmName.Trim.Length > 0 Then
             Dim AeccSurfaces As Autodesk.AECC.Interop.Land.IAeccSurfaces = Nothing
             Try
@@ -206,14 +206,14 @@ Partial Public Class HMapDGM
                     Catch ex As Exception
                     End Try
                 Else
-                    TORTERIOAcadConn.AcSendMessage("in der aktuellen DWG kann auf 'Surfaces' nicht zugegriffen werden (kein DGM vorhanden), Abbruch", True, False, True)
+                    TORTERIOAcConn.AcSendMessage("in der aktuellen DWG kann auf 'Surfaces' nicht zugegriffen werden (kein DGM vorhanden), Abbruch", True, False, True)
                 End If
             Catch ex As Exception
-                TORTERIOAcadConn.AcSendMessage("in der aktuellen DWG kann auf 'Surfaces' nicht zugegriffen werden, Abbruch", True, False, True)
+                TORTERIOAcConn.AcSendMessage("in der aktuellen DWG kann auf 'Surfaces' nicht zugegriffen werden, Abbruch", True, False, True)
             Finally
             End Try
         Else
-            TORTERIOAcadConn.AcSendMessage("Kein Name für Gelände angegeben, Abbruch", True, False, True)
+            TORTERIOAcConn.AcSendMessage("Kein Name für Gelände angegeben, Abbruch", True, False, True)
         End If
     End Function
     Public Shared Function getDGMPointsFromCurve(ByRef TrAct As Autodesk.AutoCAD.DatabaseServices.Transaction, _
@@ -346,10 +346,10 @@ Partial Public Class HMapDGM
                 If Not Poly Is Nothing Then
                     createCurveFromDgmHeights = Poly
                 Else
-                    TORTERIOAcadConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet und in 3D-Polylinie konvertiert werden", True, False, True)
+                    TORTERIOAcConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet und in 3D-Polylinie konvertiert werden", True, False, True)
                 End If
             Else
-                TORTERIOAcadConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet werden", True, False, True)
+                TORTERIOAcConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet werden", True, False, True)
             End If
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Ableitung eines Linienzugs von Geländehöhe", "TORTERIO.HMap.HMapDGM.createCurveFromDgmHeights", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
@@ -410,10 +410,10 @@ Partial Public Class HMapDGM
                 If Not Poly Is Nothing Then
                     createCurveFromDgmHeights = Poly
                 Else
-                    TORTERIOAcadConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet und in 3D-Polylinie konvertiert werden", True, False, True)
+                    TORTERIOAcConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet und in 3D-Polylinie konvertiert werden", True, False, True)
                 End If
             Else
-                TORTERIOAcadConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet werden", True, False, True)
+                TORTERIOAcConn.AcSendMessage(vbCr & "Element &h" & Hex(Curve.Handle.Value) & " konnte nicht von DGM-Höhe abgeleitet werden", True, False, True)
             End If
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei Ableitung eines Linienzugs von Geländehöhe", "TORTERIO.HMap.HMapDGM.createCurveFromDgmHeights", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
