@@ -125,9 +125,9 @@ Partial Public Class HMapDGMV2
                         If Sites.Count > 0 Then
                             For i = 0 To Sites.Count - 1
                                 If Sites.Item(i).Name.ToUpper.StartsWith(FirstSiteName.ToUpper) Then
-                                    Dim TrimmedAlignmentName As String = Mid(Sites.Item(i).Name, FirstSiteName.Length + 1)
-                                    Dim AlignmentNumber As Integer = Val(TrimmedAlignmentName)
-                                    If AlignmentNumber > NbrAct Then NbrAct = AlignmentNumber
+                                    Dim TrimmedSiteName As String = Mid(Sites.Item(i).Name, FirstSiteName.Length + 1)
+                                    Dim SiteNumber As Integer = Val(TrimmedSiteName)
+                                    If SiteNumber > NbrAct Then NbrAct = SiteNumber
                                 End If
                             Next
                         End If
