@@ -363,15 +363,15 @@ Partial Public Class HMapDGMV2
                     Try
                         ' BandStyle is read through TypeDescriptor on the band set item and then
                         ' cast; anything not castable to IAeccBandStyle is passed over.
-                        Dim objDescriptorCollCurSurf As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ProfileView.BandSet.Item(i))
+                        Dim objDescriptorCollBandSetItem As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ProfileView.BandSet.Item(i))
 
                         'Process BandStyle
-                        Dim propDescriptorCurBandStyle As System.ComponentModel.PropertyDescriptor = objDescriptorCollCurSurf.Item("BandStyle")
-                        Dim bandStyleType As Autodesk.AECC.Interop.Land.IAeccBandStyle = _
+                        Dim propDescriptorCurBandStyle As System.ComponentModel.PropertyDescriptor = objDescriptorCollBandSetItem.Item("BandStyle")
+                        Dim bandStyle As Autodesk.AECC.Interop.Land.IAeccBandStyle = _
                             TryCast(propDescriptorCurBandStyle.GetValue(ProfileView.BandSet.Item(i)), Autodesk.AECC.Interop.Land.IAeccBandStyle)
                         ' Items that throw while being read are skipped silently, so one bad band
                         ' does not stop the search.
-                        If Not bandStyleType Is Nothing AndAlso bandStyleType.Type = Autodesk.AECC.Interop.Land.AeccBandStyleType.aeccBandStyleTypeData _
+                        If Not bandStyle Is Nothing AndAlso bandStyle.Type = Autodesk.AECC.Interop.Land.AeccBandStyleType.aeccBandStyleTypeData _
                         AndAlso bandSetItem.Profile1.Name = Profile.Name Then getDataBandSetItem = bandSetItem : Exit Function
                     Catch ex As Exception
                     End Try

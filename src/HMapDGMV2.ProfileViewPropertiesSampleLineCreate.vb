@@ -225,21 +225,21 @@ Partial Public Class HMapDGMV2
                         ' later items; going down keeps the new item from being visited again and keeps the lower
                         ' indices valid.
                         For n As Int32 = ProfileView.BandSet.Count - 1 To 0 Step -1
-                            Dim AeccBandSet As Autodesk.AECC.Interop.Land.IAeccBandSetItem = ProfileView.BandSet.Item(n)
+                            Dim AeccBandSetItem As Autodesk.AECC.Interop.Land.IAeccBandSetItem = ProfileView.BandSet.Item(n)
                             Dim AeccBandStyle2 As Autodesk.AECC.Interop.Land.IAeccBandStyle
-                            AeccBandStyle2 = getBandStyle(AeccBandSet)
+                            AeccBandStyle2 = getBandStyle(AeccBandSetItem)
                             If AeccBandStyle2 IsNot Nothing AndAlso AeccBandStyle2.Type = Autodesk.AECC.Interop.Land.AeccBandStyleType.aeccBandTypeData Then
                                 ' A data band without Profile1 is dropped rather than replaced, because the replacement
                                 ' needs that profile for both profile arguments.
-                                If (CType(AeccBandSet, Autodesk.AECC.Interop.Land.IAeccProfileViewBandSetItem).Profile1 Is Nothing) Then
+                                If (CType(AeccBandSetItem, Autodesk.AECC.Interop.Land.IAeccProfileViewBandSetItem).Profile1 Is Nothing) Then
                                     ProfileView.BandSet.Remove(n)
                                 Else
                                     If AeccBandStyle2.Name <> DataBandStyleName Then
                                         ' The new band goes in right after the old one so Gap and Location can still be copied
                                         ' from the old item; removing n afterwards leaves the new band at the old position.
-                                        Dim AeccBandItem As Autodesk.AECC.Interop.Land.IAeccBandSetItem = ProfileView.BandSet.Insert(n + 1, CType(AeccDataBandStyle, Autodesk.AECC.Interop.Land.AeccBandStyle), ProfileView.Parent, CType(AeccBandSet, Autodesk.AECC.Interop.Land.IAeccProfileViewBandSetItem).Profile1, CType(AeccBandSet, Autodesk.AECC.Interop.Land.IAeccProfileViewBandSetItem).Profile1)
-                                        AeccBandItem.Gap = AeccBandSet.Gap
-                                        AeccBandItem.Location = AeccBandSet.Location
+                                        Dim AeccBandItem As Autodesk.AECC.Interop.Land.IAeccBandSetItem = ProfileView.BandSet.Insert(n + 1, CType(AeccDataBandStyle, Autodesk.AECC.Interop.Land.AeccBandStyle), ProfileView.Parent, CType(AeccBandSetItem, Autodesk.AECC.Interop.Land.IAeccProfileViewBandSetItem).Profile1, CType(AeccBandSetItem, Autodesk.AECC.Interop.Land.IAeccProfileViewBandSetItem).Profile1)
+                                        AeccBandItem.Gap = AeccBandSetItem.Gap
+                                        AeccBandItem.Location = AeccBandSetItem.Location
                                         ProfileView.BandSet.Remove(n)
                                         hasChanged = True
                                     End If
