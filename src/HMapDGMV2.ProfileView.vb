@@ -21,22 +21,22 @@ Partial Public Class HMapDGMV2
             Dim ret As ObjectId
             Dim AeccDoc As IAeccDocument = CType(HMapDGM.getAeccApp(True).ActiveDocument, IAeccDocument)
 
-            Dim ai As AcadEntity = CType(AeccDoc.HandleToObject(Hex(ObjID.Handle.Value)), AcadEntity)
-            Dim EnDCol As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ai)
+            Dim Element As AcadEntity = CType(AeccDoc.HandleToObject(Hex(ObjID.Handle.Value)), AcadEntity)
+            Dim EnDCol As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(Element)
 
             Try
 
                 ' The property is looked up by name through TypeDescriptor, so a COM object
                 ' without a "Profile" property gives Nothing here rather than an exception.
-                Dim PrDCProfileView As System.ComponentModel.PropertyDescriptor = EnDCol.Item("Profile") ' Input Property
-                If PrDCProfileView IsNot Nothing Then
-                    Dim ProfileView As Object = PrDCProfileView.GetValue(ai)   ' Value ProfileView (IAeccObject)
+                Dim PrDCProfile As System.ComponentModel.PropertyDescriptor = EnDCol.Item("Profile") ' Input Property
+                If PrDCProfile IsNot Nothing Then
+                    Dim Profile As Object = PrDCProfile.GetValue(Element)   ' Value Profile (IAeccObject)
 
-                    If ProfileView IsNot Nothing Then
-                        Dim hProfileView As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getObjectIDByHandle(ObjID.Database, CType(ProfileView, AcadEntity).Handle)
+                    If Profile IsNot Nothing Then
+                        Dim hProfile As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getObjectIDByHandle(ObjID.Database, CType(Profile, AcadEntity).Handle)
 
-                        If hProfileView.IsValid Then
-                            ret = hProfileView
+                        If hProfile.IsValid Then
+                            ret = hProfile
                         End If
                     End If
 
@@ -281,8 +281,8 @@ Partial Public Class HMapDGMV2
                 Alignment.ProfileViews IsNot Nothing AndAlso
                 Alignment.ProfileViews.Count > 0 Then
 
-                Dim GapHarea As Double = -1
-                Dim GapHar As Double = -1
+                Dim GapFirstBand As Double = -1
+                Dim GapOtherBands As Double = -1
                 For i As Integer = 0 To Alignment.ProfileViews.Count - 1
                     Dim ProfileView As IAeccProfileView = Alignment.ProfileViews.Item(i)
                     Dim ProfileViewBandset As IAeccProfileViewBandSet = ProfileView.BandSet
@@ -294,11 +294,11 @@ Partial Public Class HMapDGMV2
 
                             Dim ProfBand As IAeccProfileViewBandSetItem = ProfileViewBandset.Item(ii)
                             ' Gaps are sampled before any removal. Because the loop runs
-                            ' backwards, GapHar ends as the gap of band 1 and GapHarea as the gap
+                            ' backwards, GapOtherBands ends as the gap of band 1 and GapFirstBand as the gap
                             ' of band 0. Both are declared outside the view loop, so a view with a
-                            ' single band keeps GapHar from the previous view, or -1 if none was
+                            ' single band keeps GapOtherBands from the previous view, or -1 if none was
                             ' seen.
-                            If ii = 0 Then GapHarea = ProfBand.Gap Else GapHar = ProfBand.Gap
+                            If ii = 0 Then GapFirstBand = ProfBand.Gap Else GapOtherBands = ProfBand.Gap
                             Dim descriptorCollection As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ProfileView.BandSet.Item(ii))
                             Dim PropertyParent As System.ComponentModel.PropertyDescriptor = descriptorCollection("BandStyle")
                             Dim BandStyle As IAeccBandStyle = TryCast(PropertyParent.GetValue(ProfileView.BandSet.Item(ii)), IAeccBandStyle)
@@ -356,10 +356,10 @@ Partial Public Class HMapDGMV2
                             If fndProfBand >= 0 Then
                                 If fndProfBand <> iIns Then
                                     'verschieben
-                                    If iIns = 0 Then CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapHarea Else CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapHar
+                                    If iIns = 0 Then CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapFirstBand Else CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapOtherBands
                                     ProfileViewBandset.Swap(fndProfBand, iIns)
                                 Else
-                                    If fndProfBand = 0 Then CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapHarea Else CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapHar
+                                    If fndProfBand = 0 Then CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapFirstBand Else CType(ProfileViewBandset.Item(fndProfBand), IAeccProfileViewBandSetItem).Gap = GapOtherBands
                                 End If
                             Else
                                 'einfügen
@@ -374,7 +374,7 @@ Partial Public Class HMapDGMV2
                                 ' default gap.
                                 Try
 
-                                    If iIns = 0 Then ProfBand.Gap = GapHarea Else ProfBand.Gap = GapHar
+                                    If iIns = 0 Then ProfBand.Gap = GapFirstBand Else ProfBand.Gap = GapOtherBands
                                 Catch ex As Exception
 
                                 End Try
@@ -402,7 +402,7 @@ Partial Public Class HMapDGMV2
                     Try
                         ' Replace removes every occurrence of the suffix, not only the trailing
                         ' one.
-                        Dim addString As String = ProfileViewName.Replace(AutoNumberSuffix, "")
+                        Dim nameBase As String = ProfileViewName.Replace(AutoNumberSuffix, "")
 
                         'nächsten Suffix ermitteln
                         Dim iSfx As Integer = -1
@@ -417,8 +417,8 @@ Partial Public Class HMapDGMV2
                                         If Alignment.Profiles.Count > 0 Then
                                             For v As Integer = 0 To CType(Alignment.ProfileViews, IAeccProfileViews).Count - 1
                                                 ' Matching is case-insensitive on the prefix.
-                                                If CType(Alignment.ProfileViews, IAeccProfileViews).Item(v).Name.ToUpper.StartsWith(addString.ToUpper) Then
-                                                    Dim sfx As String = Mid(CType(Alignment.ProfileViews, IAeccProfileViews).Item(v).Name, addString.Length + 1)
+                                                If CType(Alignment.ProfileViews, IAeccProfileViews).Item(v).Name.ToUpper.StartsWith(nameBase.ToUpper) Then
+                                                    Dim sfx As String = Mid(CType(Alignment.ProfileViews, IAeccProfileViews).Item(v).Name, nameBase.Length + 1)
                                                     ' Val reads leading digits only, so a non-numeric
                                                     ' remainder counts as 0.
                                                     Dim i0 As Integer = CInt(Val(sfx))
@@ -434,7 +434,7 @@ Partial Public Class HMapDGMV2
                         ' Zero-pads to as many digits as the suffix holds "X" characters. Example:
                         ' three X and a highest existing number of 7 give the prefix followed by
                         ' "008".
-                        ret = addString & Format(iSfx + 1, Space(TORTERIOTools.TORTERIOString.TORTERIO_CharCount(AutoNumberSuffix, "X")).Replace(" ", "0"))
+                        ret = nameBase & Format(iSfx + 1, Space(TORTERIOTools.TORTERIOString.TORTERIO_CharCount(AutoNumberSuffix, "X")).Replace(" ", "0"))
 
                     Catch ex As Exception
                         TORTERIOTools.TORTERIOMessaging.MessageAdd("Fehler bei ProfileView/Hoehenplannamensermittlung", "TORTERIO.HMap.HMapDGMV2.HMapProfileView.getProfileViewNameNext", ex)
