@@ -81,11 +81,11 @@ Partial Public Class HMapDGMV2
                     'StyleListe des Zieldokumentes
                     StyleNameList = New Collection
                     ' Create list of Section View Style names
-                    For Each ProfileViewStyle As Land.IAeccSectionViewStyle In CivilDoc.SectionViewStyles
+                    For Each aStyle As Land.IAeccSectionViewStyle In CivilDoc.SectionViewStyles
                         ' The name doubles as the Collection key. A repeated name raises
                         ' ArgumentException, so the method goes to the catch and the list stays
                         ' incomplete.
-                        StyleNameList.Add(ProfileViewStyle.Name, ProfileViewStyle.Name)
+                        StyleNameList.Add(aStyle.Name, aStyle.Name)
                     Next
 
                 Else
