@@ -525,9 +525,9 @@ Public Class F_ProfileCreate
                                             ' + 26 / 1.04 = 125. When two pieces share an end
                                             ' station, the height found first is kept and later
                                             ' duplicates are dropped.
-                                            Dim StationLayer As Double = FromStation + dgmCurveLength / KmFactor
-                                            If Not StationHeightL.ContainsKey(StationLayer) Then
-                                                StationHeightL.Add(StationLayer, PntStaDgmHVl.Z)
+                                            Dim Station As Double = FromStation + dgmCurveLength / KmFactor
+                                            If Not StationHeightL.ContainsKey(Station) Then
+                                                StationHeightL.Add(Station, PntStaDgmHVl.Z)
                                             End If
                                         Catch ex As System.Exception
 
@@ -803,19 +803,19 @@ Public Class F_ProfileCreate
             '2. Anfügen fehlender Profile an BL
             For JPntr As Integer = 0 To Alignment.Profiles.Count - 1
                 Try
-                    Dim newProfile As Boolean = False
+                    Dim BLItemExists As Boolean = False
                     For Each JBlItem As LstProfileItem In BL
                         If JBlItem.ProfileName.ToUpper = CType(Alignment.Profiles.Item(JPntr), IAeccProfile).Name.ToUpper Then
-                            ' newProfile becomes True when the name is already listed, and then
+                            ' BLItemExists becomes True when the name is already listed, and then
                             ' nothing is added.
-                            newProfile = True
+                            BLItemExists = True
                             'Zuerst Abbruch der InnerSchleife (bei Treffer)
                             Exit For
                         End If
                     Next
 
                     'Bestehendes Profil je nach treffer anfügen
-                    If Not newProfile Then
+                    If Not BLItemExists Then
                         BL.Add(New LstProfileItem(Alignment.Profiles.Item(JPntr)))
                     End If
                 Catch ex As System.Exception
