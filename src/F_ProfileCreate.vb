@@ -728,11 +728,11 @@ Public Class F_ProfileCreate
         Dim AeccAlignment As IAeccAlignment
 
         If Not pAeccDoc Is Nothing AndAlso _
-                    Not CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Sites Is Nothing AndAlso _
-                    CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Sites.Count > 0 Then
+                    Not pAeccDoc.Sites Is Nothing AndAlso _
+                    pAeccDoc.Sites.Count > 0 Then
             ' Alignments of all sites are listed by name only. Later lookups go by that name.
-            For sitencntr As Integer = 0 To CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Sites.Count - 1
-                Dim AeccSite As IAeccSite = CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Sites.Item(sitencntr)
+            For sitencntr As Integer = 0 To pAeccDoc.Sites.Count - 1
+                Dim AeccSite As IAeccSite = pAeccDoc.Sites.Item(sitencntr)
 
                 For AlignmentPntr As Integer = 0 To AeccSite.Alignments.Count - 1
                     AeccAlignment = AeccSite.Alignments.Item(AlignmentPntr)
@@ -838,10 +838,10 @@ Public Class F_ProfileCreate
         clearSurfaces()
 
         If Not pAeccDoc Is Nothing AndAlso _
-                    Not CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Surfaces Is Nothing AndAlso _
-                    CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Surfaces.Count > 0 Then
-            For SurfacePntr As Integer = 0 To CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Surfaces.Count - 1
-                LST_Surfaces.Items.Add(CType(CType(pAeccDoc, Autodesk.AECC.Interop.UiLand.IAeccDocument).Surfaces.Item(SurfacePntr), IAeccSurface).Name)
+                    Not pAeccDoc.Surfaces Is Nothing AndAlso _
+                    pAeccDoc.Surfaces.Count > 0 Then
+            For SurfacePntr As Integer = 0 To pAeccDoc.Surfaces.Count - 1
+                LST_Surfaces.Items.Add(CType(pAeccDoc.Surfaces.Item(SurfacePntr), IAeccSurface).Name)
             Next
         End If
     End Sub
