@@ -275,7 +275,6 @@ Public Class F_ProfileCreate
             Dim AeccAlignment As Autodesk.AECC.Interop.Land.IAeccAlignment = Nothing
             Dim AeccSurface As Autodesk.AECC.Interop.Land.IAeccSurface = Nothing
             Dim AcadCurve As Acad.Curve = Nothing
-            Dim AcadEntity As Autodesk.AutoCAD.Interop.Common.AcadEntity = Nothing
 
             If RetVal Then
                 AeccAlignment = HMapDGMV2.HMapAlignment.getAlignmentByName(pAeccDoc, Me.COMB_AlignmentSelect.Text)
@@ -352,9 +351,6 @@ Public Class F_ProfileCreate
                 Dim AcadPoint2dProfile As New SortedList(Of Double, Point2d)
                 Dim AeccSampleLineGroup As IAeccSampleLineGroup = CType(AeccAlignment.SampleLineGroups.Item(0), IAeccSampleLineGroup)
                 Dim SamLineCount As Integer = AeccSampleLineGroup.SampleLines.Count
-
-                Dim SamLineCoordValues(SamLineCount - 1) As Double
-                Dim AcadPoint3d(SamLineCount - 1) As Point3d
 
                 For SamLinePointerNr As Integer = 0 To SamLineCount - 1
                     Dim AeccSampleLine As IAeccSampleLine = CType(AeccSampleLineGroup.SampleLines.Item(SamLinePointerNr), IAeccSampleLine)
@@ -719,8 +715,6 @@ Public Class F_ProfileCreate
         Me.COMB_AlignmentSelect.Items.Clear()
     End Sub
     Private Sub fillAlignments()
-        Dim RetVal As Boolean = True
-
         clearAlignments()
 
         clearProfiles()
