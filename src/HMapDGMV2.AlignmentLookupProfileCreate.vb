@@ -131,8 +131,7 @@ Partial Public Class HMapDGMV2
                             ' Alignment.Handle is a hexadecimal string. The "&h" prefix lets CLng
                             ' parse it as a hex number. An object that is not a Curve makes CType
                             ' throw, which is caught below, and the function then returns False.
-                            Dim tempOb As Curve = CType(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getObjectByHandle(Tract, AcadDocDB, CLng("&h" & Alignment.Handle), OpenMode.ForRead), Curve)
-                            RetCurve = tempOb
+                            RetCurve = CType(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getObjectByHandle(Tract, AcadDocDB, CLng("&h" & Alignment.Handle), OpenMode.ForRead), Curve)
                             RetStartStation = Alignment.StartingStation
                             RetEndStation = Alignment.EndingStation
 

@@ -353,7 +353,6 @@ Partial Public Class HMapDGMV2
 
                     ' Updated ensures Update runs at most once per call and only when something changed (see
                     ' note below).
-                    Dim iStyle As Autodesk.AECC.Interop.Land.IAeccSampleLineStyle = SampleLine.Style
                     'Hinweis: IAeccSampleLine Mehrfachausführung von Update() führt zu Abstürzen von Civil3D!!!
                     If Updated Then SampleLine.Update()
 

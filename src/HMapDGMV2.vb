@@ -87,8 +87,7 @@ Partial Public Class HMapDGMV2
                         End If
 
                         'Gebiet anlegen:
-                        Dim tmpSite As IAeccSite = Sites.Add(NewSiteName.Trim)
-                        getSite = tmpSite
+                        getSite = Sites.Add(NewSiteName.Trim)
                     End If
                 Catch ex As Exception
                     MessageAdd("Fehler bei Gebietsauswahl/-anlegen", _
