@@ -636,7 +636,7 @@ Public Class F_ProfileCreate
                             ' Placeholder names from the LstProfileItem constructors are replaced
                             ' by a name built from the axis and the source.
                             If tmpProfileName.ToUpper.StartsWith("<NEU") Then
-                                tmpProfileName = AeccAlignment.Name & "_" & LstProfileItemValue.ProfileSurfaceName & "_(XXX)"
+                                tmpProfileName = AeccAlignment.Name & "_" & LstProfileItemValue.ProfileSurfaceName & "_" & HMapDGMV2.AutoNumberSuffix
                             End If
 
                             SelectedProfileItem = HMapDGMV2.HMapProfile.createProfileBySurface(pAeccDoc, AeccAlignment, _
@@ -645,7 +645,7 @@ Public Class F_ProfileCreate
                         ElseIf Not LstProfileItemValue.ProfilePoints Is Nothing Then
                             Dim tmpProfileName As String = LstProfileItemValue.ProfileName
                             If tmpProfileName.ToUpper.StartsWith("<NEU") Then
-                                tmpProfileName = AeccAlignment.Name & "_VP_(XXX)"
+                                tmpProfileName = AeccAlignment.Name & "_VP_" & HMapDGMV2.AutoNumberSuffix
                             End If
 
                             SelectedProfileItem = HMapDGMV2.HMapProfile.createProfileByPoints(pAeccDoc, AeccAlignment, _
@@ -654,7 +654,7 @@ Public Class F_ProfileCreate
                         ElseIf Not LstProfileItemValue.StationPoints Is Nothing Then
                             Dim tmpProfileName As String = LstProfileItemValue.ProfileName
                             If tmpProfileName.ToUpper.StartsWith("<NEU") Then
-                                tmpProfileName = AeccAlignment.Name & "_STA_(XXX)"
+                                tmpProfileName = AeccAlignment.Name & "_STA_" & HMapDGMV2.AutoNumberSuffix
                             End If
 
                             SelectedProfileItem = HMapDGMV2.HMapProfile.createProfileByStations(pAeccDoc, AeccAlignment, _

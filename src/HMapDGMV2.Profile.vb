@@ -327,7 +327,7 @@ Partial Public Class HMapDGMV2
             getProfileName = My.Settings.HMapDGMV2_ProfileNameDefault & "_" & _
                                       Alignment.Name & "_" & SurfaceName
             If AddAutoNumber Then
-                getProfileName = getProfileNameNext(Sites, getProfileName & "_(XXX)")
+                getProfileName = getProfileNameNext(Sites, getProfileName & "_" & AutoNumberSuffix)
             End If
         End Function
         ''' <summary>
