@@ -97,7 +97,7 @@ Public Class F_ProfileCreate
     Private Sub CMD_PointsSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_PointsSelect.Click
         Dim RetVal As Boolean = True
         'enthält die Punkte aus der Schnittmenge Achse/VermPkt  inner CatchDistance (holt diese aus pVermPnts)
-        Dim TxtIDsInDist As New Collection
+        Dim VermPntsInDist As New Collection
 
         Dim AcadTrans As Acad.Transaction = Nothing
 
@@ -199,7 +199,7 @@ Public Class F_ProfileCreate
                                             ' projected point + StartingStation. Example: 37.5 m
                                             ' along with a starting station of 1000 gives 1037.5.
                                             VermPnt.Station = AcadPoly.GetDistAtPoint(VermPnt.PntOnAlignment) + AeccAlignment.StartingStation
-                                            TxtIDsInDist.Add(VermPnt, VermPnt.Key)
+                                            VermPntsInDist.Add(VermPnt, VermPnt.Key)
                                         Else
                                             'Kein VermPkt Element
                                         End If
@@ -208,14 +208,14 @@ Public Class F_ProfileCreate
                             End If
 
                             ' A profile needs at least two survey points.
-                            If TxtIDsInDist.Count < 2 Then
+                            If VermPntsInDist.Count < 2 Then
                                 TORTERIOMessaging.MessageAdd("Keine (zu wenige) Vermessungspunkte gewählt", "TORTERIO.HMap.F_ProfileCreate.CMD_PointsSelect_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
                                 RetVal = False
                             End If
                         Case "Achse"
                             Dim PromptDoubleRes As PromptDoubleResult = pAcadDoc.Editor.GetDistance(vbCr & "Abstand zu Achse angeben: ")
                             ' Only a positive distance is accepted. A cancelled prompt leaves
-                            ' TxtIDsInDist empty, so the check after the Select rejects it.
+                            ' VermPntsInDist empty, so the check after the Select rejects it.
                             If PromptDoubleRes.Status = PromptStatus.OK AndAlso PromptDoubleRes.Value > 0 Then
                                 Dim Dist As Double = PromptDoubleRes.Value
                                 For Each VermPnt As HMapDGMV2.HMapAlignment.HMapVermPoint In pVermPnts
@@ -223,11 +223,11 @@ Public Class F_ProfileCreate
 
                                     If VermPnt.getDistZ0() <= Dist Then
                                         VermPnt.Station = AcadPoly.GetDistAtPoint(VermPnt.PntOnAlignment) + AeccAlignment.StartingStation
-                                        TxtIDsInDist.Add(VermPnt, VermPnt.Key)
+                                        VermPntsInDist.Add(VermPnt, VermPnt.Key)
                                     End If
                                 Next
 
-                                If TxtIDsInDist.Count < 2 Then
+                                If VermPntsInDist.Count < 2 Then
                                     TORTERIOMessaging.MessageAdd("Keine (zu wenige) Vermessungspunkte innerhalb der Distanz gefunden", "TORTERIO.HMap.F_ProfileCreate.CMD_PointsSelect_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
                                     RetVal = False
                                 End If
@@ -242,14 +242,14 @@ Public Class F_ProfileCreate
                 End If
 
                 ' Applies the two-point rule to every keyword branch and to a cancelled prompt.
-                RetVal = RetVal AndAlso Not TxtIDsInDist.Count < 2
+                RetVal = RetVal AndAlso Not VermPntsInDist.Count < 2
 
                 Me.Visible = True
             End If
 
             If RetVal Then
                 'vorlaeufig aus Vermessungspunkte erzeugen
-                Dim ProfileItem As New LstProfileItem(TxtIDsInDist, pProfileStyleName)
+                Dim ProfileItem As New LstProfileItem(VermPntsInDist, pProfileStyleName)
                 LstProfileItem.addToDatagrid(ProfileItem, Me.DGV_Profiles)
             End If
         Catch ex As System.Exception
