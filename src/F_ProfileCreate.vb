@@ -267,7 +267,6 @@ Public Class F_ProfileCreate
     End Sub
     Private Sub CMD_AlignmentsParallelSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_AlignmentsParallelSelect.Click
         Dim RetVal As Boolean = True
-        Dim ProfileValues As New Collection
 
         Dim AcadTrans As Acad.Transaction = Nothing
 
