@@ -231,8 +231,8 @@ Partial Public Class HMapDGMV2
                             Dim Band As IAeccProfileViewBandSetItem = ProfileView.BandSet.Item(ii)
 
                             Dim descriptorCollection As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(Band)
-                            Dim PropertyParent As System.ComponentModel.PropertyDescriptor = descriptorCollection("BandStyle")
-                            Dim BandStyle As IAeccBandStyle = TryCast(PropertyParent.GetValue(Band), IAeccBandStyle)
+                            Dim PropertyBandStyle As System.ComponentModel.PropertyDescriptor = descriptorCollection("BandStyle")
+                            Dim BandStyle As IAeccBandStyle = TryCast(PropertyBandStyle.GetValue(Band), IAeccBandStyle)
                             ' A band whose profile cannot be read is skipped.
                             Dim BandProfile As IAeccProfile = Nothing
                             Try
@@ -300,8 +300,8 @@ Partial Public Class HMapDGMV2
                             ' seen.
                             If ii = 0 Then GapFirstBand = ProfBand.Gap Else GapOtherBands = ProfBand.Gap
                             Dim descriptorCollection As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(ProfileView.BandSet.Item(ii))
-                            Dim PropertyParent As System.ComponentModel.PropertyDescriptor = descriptorCollection("BandStyle")
-                            Dim BandStyle As IAeccBandStyle = TryCast(PropertyParent.GetValue(ProfileView.BandSet.Item(ii)), IAeccBandStyle)
+                            Dim PropertyBandStyle As System.ComponentModel.PropertyDescriptor = descriptorCollection("BandStyle")
+                            Dim BandStyle As IAeccBandStyle = TryCast(PropertyBandStyle.GetValue(ProfileView.BandSet.Item(ii)), IAeccBandStyle)
                             If BandStyle IsNot Nothing AndAlso BandStyle.Type = AeccBandStyleType.aeccBandProfileDataStyle Then
 
                                 'vorhandene Profile/Profilansichtsbänder prüfen
