@@ -529,11 +529,8 @@ Module AcadVersionSpecific
         ' pick, profile view pick. Once it turns False, every later step is skipped and the
         ' Finally block only disposes whatever transaction exists.
         Dim ContinueAction As Boolean = True
-        Dim PntColl As New Collection
 
         Dim AeccAlign As cviCOM.IAeccAlignment
-        Dim AeccSurface As cviCOM.IAeccSurface
-        Dim AcadObj As Autodesk.AutoCAD.Interop.Common.AcadEntity
 
         Dim ProfileView As Autodesk.Civil.DatabaseServices.ProfileView
         Dim profileName As String
@@ -552,12 +549,10 @@ Module AcadVersionSpecific
         Try
 
             AeccAlign = Nothing
-            AeccSurface = Nothing
 
 
             PolyCurve = Nothing
 
-            AcadObj = Nothing
 
             'Achse ========================================================================================================
             If ContinueAction Then
