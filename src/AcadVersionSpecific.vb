@@ -539,7 +539,7 @@ Module AcadVersionSpecific
         Dim Pnts As acGm.Point3dCollection
 
         Dim aeccSites As cviCOM.IAeccSites
-        Dim aeccSure As cviCOM.IAeccSurface
+        Dim aeccSurf As cviCOM.IAeccSurface
 
         'Try halb durch Transaction am Ende wieder verworfen
         Dim TrAct As acDb.Transaction = Nothing
@@ -629,11 +629,11 @@ Module AcadVersionSpecific
                 If Not ProfileView Is Nothing Then
                     'Existierende FlächeDGM ermitteln
                     aeccSites = AeccDoc.Sites
-                    aeccSure = Nothing
+                    aeccSurf = Nothing
 
                     profileName = HMapDGMV2.HMapProfile.getProfileName(aeccSites,
                                                                        AeccAlign,
-                                                                       aeccSure,
+                                                                       aeccSurf,
                                                                        True)
 
                     ' The profile is added to the alignment as soon as a profile view has been
