@@ -202,8 +202,6 @@ Public Class HMapCivilTools
             Next
 
 
-            Dim pStyleList As Microsoft.VisualBasic.Collection = New Microsoft.VisualBasic.Collection()
-
             ' When no objects were found, the bar is left untouched. Minimum is 1 and the counter
             ' is increased before it is assigned, so the first value is 1 and the last equals
             ' Maximum.
