@@ -426,8 +426,8 @@ Public Class HMapCivilTools
     Private Shared Function getStyleTypes() As List(Of Type)
         If pStyleTypes Is Nothing Then
             pStyleTypes = New List(Of Type)
-            Dim aseembly As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(Autodesk.Civil.DatabaseServices.Styles.DisplayStyle))
-            Dim pTypes = aseembly.GetTypes()
+            Dim stylesAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(Autodesk.Civil.DatabaseServices.Styles.DisplayStyle))
+            Dim pTypes = stylesAssembly.GetTypes()
             For Each t As Type In pTypes
                 If t.Name.ToUpper() Like "*STYLE" Then
                     Debug.Print("Style: " & t.Name)
@@ -446,8 +446,8 @@ Public Class HMapCivilTools
     Private Shared Function getDisplayStyleTypes() As List(Of Type)
         If pDisplayStyleTypes Is Nothing Then
             pDisplayStyleTypes = New List(Of Type)
-            Dim aseembly As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(Autodesk.Civil.DatabaseServices.Styles.DisplayStyle))
-            Dim pTypes = aseembly.GetTypes()
+            Dim stylesAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetAssembly(GetType(Autodesk.Civil.DatabaseServices.Styles.DisplayStyle))
+            Dim pTypes = stylesAssembly.GetTypes()
             For Each t As Type In pTypes
                 If t.Name.ToUpper() Like "*STYLETYPE" Then
                     Debug.Print("StyleType: " & t.Name)
