@@ -127,13 +127,13 @@ Public Class F_CivilStyleImport
                         ' Starts at 0 in case no radio button is checked. RAD_ImportUsage03
                         ' ("belassen") starts checked, so in practice one of the three cases
                         ' applies.
-                        Dim AeccStyleExportConflictResolutionMethod As Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod = 0
+                        Dim ConflictResolution As Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod = 0
                         If (RAD_ImportUsage01.Checked) Then
-                            AeccStyleExportConflictResolutionMethod = Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod.AeccOverwrite
+                            ConflictResolution = Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod.AeccOverwrite
                         ElseIf (RAD_ImportUsage02.Checked) Then
-                            AeccStyleExportConflictResolutionMethod = Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod.AeccRename
+                            ConflictResolution = Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod.AeccRename
                         ElseIf (RAD_ImportUsage03.Checked) Then
-                            AeccStyleExportConflictResolutionMethod = Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod.AeccDont
+                            ConflictResolution = Autodesk.AECC.Interop.Land.AeccStyleExportConflictResolutionMethod.AeccDont
                         End If
 
                         ' Style types not listed here are skipped without a message.
@@ -148,8 +148,8 @@ Public Class F_CivilStyleImport
                                     ' The Civil document is cast to AcadDocument to reach the
                                     ' Database that ExportTo writes into. If the cast fails, the
                                     ' Catch below reports it for this style only.
-                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
-                                    If pLabelStyleSet IsNot Nothing Then pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
+                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
+                                    If pLabelStyleSet IsNot Nothing Then pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
                                 End If
 
                             Case CivilStyleTypeEnum.AeccProfileStyle
@@ -161,8 +161,8 @@ Public Class F_CivilStyleImport
                                 ElseIf pLabelStyleSet Is Nothing Then
                                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("BeschriftungsStilSatz '" & styleName & "' konnte aus Vorlage nicht eingelesen werden ", "TORTERIO.HMap.F_CivilStyleImport.CMD_Import_Click")
                                 Else
-                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
-                                    pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
+                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
+                                    pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
                                 End If
 
                             Case CivilStyleTypeEnum.AeccProfileViewStyle
@@ -174,8 +174,8 @@ Public Class F_CivilStyleImport
                                 ElseIf pBandStyleSet Is Nothing Then
                                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("BandStilsatz '" & styleName & "' konnte aus Vorlage nicht eingelesen werden ", "TORTERIO.HMap.F_CivilStyleImport.CMD_Import_Click")
                                 Else
-                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
-                                    pBandStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
+                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
+                                    pBandStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
                                 End If
 
                             Case CivilStyleTypeEnum.AeccSampleLineStyle
@@ -187,8 +187,8 @@ Public Class F_CivilStyleImport
                                 ElseIf pLabelStyleSet Is Nothing Then
                                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("BeschriftungsStilSatz '" & styleName & "' konnte aus Vorlage nicht eingelesen werden ", "TORTERIO.HMap.F_CivilStyleImport.CMD_Import_Click")
                                 Else
-                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
-                                    pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
+                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
+                                    pLabelStyleSet.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
                                 End If
 
                             Case CivilStyleTypeEnum.AeccSectionViewStyle
@@ -199,7 +199,7 @@ Public Class F_CivilStyleImport
                                 If pStyle Is Nothing Then
                                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Stil '" & styleName & "' konnte aus Vorlage nicht eingelesen werden ", "TORTERIO.HMap.F_CivilStyleImport.CMD_Import_Click")
                                 Else
-                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, AeccStyleExportConflictResolutionMethod)
+                                    pStyle.ExportTo(CType(pDestDoc, AcadDocument).Database, ConflictResolution)
                                 End If
                         End Select
                     Catch ex As Exception
